@@ -1,0 +1,52 @@
+Partial Class frmMain
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents EntireMapArea100PercentToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents VisibleMapArea100PercentToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents EntireMapAreaCurrentZoomToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents VisibleMapAreaCurrentZoomToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tabTrack As System.Windows.Forms.TabPage
+    Friend WithEvents radHeartRate As System.Windows.Forms.RadioButton
+    Friend WithEvents radElevation As System.Windows.Forms.RadioButton
+    Friend WithEvents radSpeed As System.Windows.Forms.RadioButton
+    Friend WithEvents radSingleColor As System.Windows.Forms.RadioButton
+    Friend WithEvents Label18 As System.Windows.Forms.Label
+    Friend WithEvents txtTrackInformation As System.Windows.Forms.TextBox
+    Friend WithEvents btnExportWaypoints As System.Windows.Forms.Button
+    Friend WithEvents btnImportWaypoints As System.Windows.Forms.Button
+    Friend WithEvents chkMassStart As System.Windows.Forms.CheckBox
+    Friend WithEvents dlgOpen As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents dlgSaveAs As System.Windows.Forms.SaveFileDialog
+    Friend WithEvents dlgOpenMapImage As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents dlgLoadTracks As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents dlgExportImage As System.Windows.Forms.SaveFileDialog
+    Friend WithEvents dlgImportWaypoints As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents dlgExportWaypoints As System.Windows.Forms.SaveFileDialog
+    Friend WithEvents chkUseThisPoint As System.Windows.Forms.CheckBox
+    Friend WithEvents btnDelete As System.Windows.Forms.Button
+    Friend WithEvents btnOK As System.Windows.Forms.Button
+    Friend WithEvents TextBox4 As System.Windows.Forms.TextBox
+    Friend WithEvents txtCalibrationInformation As System.Windows.Forms.TextBox
+    Friend WithEvents TextBox3 As System.Windows.Forms.TextBox
+    Friend WithEvents ReplaceTracksToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tmrPlayback As System.Windows.Forms.Timer
+    Friend WithEvents SplitContainer2 As System.Windows.Forms.SplitContainer
+    Friend WithEvents Panel2 As System.Windows.Forms.Panel
+    Friend WithEvents HScrollBar2 As System.Windows.Forms.HScrollBar
+    Friend WithEvents VScrollBar2 As System.Windows.Forms.VScrollBar
+    Friend WithEvents picGraph As System.Windows.Forms.PictureBox
+    Friend WithEvents MenuStrip2 As System.Windows.Forms.MenuStrip
+    Friend WithEvents cboGraphTrack As System.Windows.Forms.ToolStripComboBox
+    Friend WithEvents cboGraphType As System.Windows.Forms.ToolStripComboBox
+    Friend WithEvents cboGraphZoomHorizontal As System.Windows.Forms.ToolStripComboBox
+    Friend WithEvents FileAssociationToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents OGPSFilesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator5 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents GPXFilesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TCXFilesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents chkShowGraph As System.Windows.Forms.CheckBox
+    Friend WithEvents chkSampleSpeedAtPoints As System.Windows.Forms.CheckBox
+    Friend WithEvents SplitContainer3 As System.Windows.Forms.SplitContainer
+    Friend WithEvents lstTracks As System.Windows.Forms.TreeView
+    Friend WithEvents TrackContextMenuStrip As System.Windows.Forms.ContextMenuStrip
+End Class
