@@ -34,7 +34,7 @@ Public Class ColorList
          Parts = ColorString.Split(","c)
          ' Color.FromArgb throws if any component is outside 0-255. A piece with fewer than four
          ' parts also throws.
-         varColorList.Add(Color.FromArgb(ParseInteger(Trim(Parts(0))), ParseInteger(Trim(Parts(1))), ParseInteger(Trim(Parts(2))), ParseInteger(Trim(Parts(3)))))
+         varColorList.Add(System.Drawing.Color.FromArgb(ParseInteger(Trim(Parts(0))), ParseInteger(Trim(Parts(1))), ParseInteger(Trim(Parts(2))), ParseInteger(Trim(Parts(3)))))
       Next
       If varColorList.Count = 0 Then Throw New Exception("Color list must have at least one color")
       UpdateControls()

@@ -477,7 +477,7 @@ Public Class Track
             DrawingColor = Color
         ElseIf TrackColors.Count = 1 Then
             SingleColor = True
-            DrawingColor = TrackColors.Item(0)
+            DrawingColor = TrackColors(0)
         ElseIf MeasurementRange.ValueLow = MeasurementRange.ValueHigh Then
             SingleColor = True
             DrawingColor = BlendColors(TrackColors, 0.5)
@@ -520,11 +520,11 @@ Public Class Track
             Score = ColorCount
         End If
         If Score = Int(Score) Then
-            BaseColor = TrackColors.Item(CInt(Int(Score)))
+            BaseColor = TrackColors(CInt(Int(Score)))
             Return System.Drawing.Color.FromArgb(BaseColor.R, BaseColor.G, BaseColor.B)
         Else
-            Color1 = TrackColors.Item(CInt(Int(Score)))
-            Color2 = TrackColors.Item(CInt(Int(Score) + 1))
+            Color1 = TrackColors(CInt(Int(Score)))
+            Color2 = TrackColors(CInt(Int(Score) + 1))
             Factor1 = Score - Int(Score)
             Factor0 = 1 - Factor1
             Return System.Drawing.Color.FromArgb(CInt(Color1.R * Factor0 + Color2.R * Factor1),
@@ -548,6 +548,57 @@ Public Class Track
         Next i
 
     End Sub
+
+    ''' <summary>
+    ''' Draws the segments between the TrackXY points. With playback the clock is ZeroTime plus
+    ''' PlaybackTime milliseconds and only segments that end by then are drawn: a base-layer call
+    ''' starts from the first point, an upper-layer call goes on from PointFrom, where the last call
+    ''' stopped. Playback and PlaybackPoint tell where the track's marker is.
+    ''' </summary>
+    Public Sub DrawTrack(ByRef ImageDestination As frmMain.ImageDestinationStructure, ByRef Feature As Feature,
+                         ByRef BaseLayer As Boolean, ByRef Playing As Boolean, ByRef PlaybackTime As Integer)
+
+        Dim Clock As Date = ZeroTime.AddMilliseconds(PlaybackTime)
+        Dim PointTo As Integer = TrackPoints - 1
+        Dim SegmentColor As Color
+        Dim i As Integer
+
+        If BaseLayer Then PointFrom = 0
+        Playback = False
+        If Playing Then
+            Do While PointTo >= 0 AndAlso TrackPointArray(PointTo).Time > Clock
+                PointTo -= 1
+            Loop
+            If PointTo >= 0 Then
+                Playback = True
+                If PointTo = TrackPoints - 1 Then
+                    PlaybackPoint = ScreenPoint(ImageDestination, TrackXY(PointTo).X, TrackXY(PointTo).Y)
+                Else
+                    ' The marker lies between the two points around the clock.
+                    Dim Fraction As Double = Clock.Subtract(TrackPointArray(PointTo).Time).TotalSeconds / TrackSegment(PointTo).Time
+                    PlaybackPoint = ScreenPoint(ImageDestination, TrackXY(PointTo).X + (TrackXY(PointTo + 1).X - TrackXY(PointTo).X) * Fraction,
+                                                TrackXY(PointTo).Y + (TrackXY(PointTo + 1).Y - TrackXY(PointTo).Y) * Fraction)
+                End If
+            End If
+        End If
+
+        Using TrackPen As New Pen(DrawingColor, Feature.Width)
+            TrackPen.StartCap = Drawing2D.LineCap.Round
+            TrackPen.EndCap = Drawing2D.LineCap.Round
+            For i = PointFrom To PointTo - 1
+                If SingleColor Then SegmentColor = DrawingColor Else SegmentColor = TrackSegment(i).Color
+                TrackPen.Color = System.Drawing.Color.FromArgb(Feature.Opacity, SegmentColor)
+                ImageDestination.Graphics.DrawLine(TrackPen, ScreenPoint(ImageDestination, TrackXY(i).X, TrackXY(i).Y),
+                                                   ScreenPoint(ImageDestination, TrackXY(i + 1).X, TrackXY(i + 1).Y))
+            Next i
+        End Using
+        PointFrom = Math.Max(PointFrom, PointTo)
+
+    End Sub
+
+    Private Function ScreenPoint(ByRef ImageDestination As frmMain.ImageDestinationStructure, ByVal X As Double, ByVal Y As Double) As PointF
+        Return New PointF(CSng(X * ImageDestination.ZoomFactor - ImageDestination.PicX), CSng(Y * ImageDestination.ZoomFactor - ImageDestination.PicY))
+    End Function
 
     Public Sub DrawLapPoints(ByRef ImageDestination As frmMain.ImageDestinationStructure, ByRef Feature As Feature)
 

@@ -201,6 +201,30 @@ Public Class frmDisplaySettings
     End Sub
 
     ''' <summary>
+    ''' Makes ColorSetButtons colour buttons in a row from the hidden template button and hands them,
+    ''' with the count list, to the colour list.
+    ''' </summary>
+    Private Sub CreateColorListControls(ByRef ColorList As ColorList, ByRef NumberOfColors As ComboBox, ByRef TemplateButton As Button)
+        Dim ColorButtons(ColorSetButtons - 1) As Button
+        NumberOfColors.TabIndex = NextTabIndex()
+        For I As Integer = 0 To ColorSetButtons - 1
+            ColorButtons(I) = New Button
+            With ColorButtons(I)
+                .Location = New Point(TemplateButton.Left + I * (TemplateButton.Width + 3), TemplateButton.Top)
+                .Size = TemplateButton.Size
+                .Tag = I
+                .TabIndex = NextTabIndex()
+                .UseVisualStyleBackColor = False
+            End With
+            AddHandler ColorButtons(I).Click, AddressOf ColorList.btnColor_Click
+            Controls.Add(ColorButtons(I))
+        Next
+        ColorList.cboNumberOfColors = NumberOfColors
+        ColorList.btnColor = ColorButtons
+        ColorList.UpdateControls()
+    End Sub
+
+    ''' <summary>
     ''' Returns the current value, then advances. The first call returns 0 and the next returns 1.
     ''' </summary>
     Private Function NextTabIndex() As Integer

@@ -128,12 +128,12 @@ NoItemSelectedShortcuts:
 					For Each intTrack In ClickableTracks
 						With Track(intTrack)
 							For intTrackPoint = 0 To .TrackPoints - 1
-								With Track(intTrack).a(intTrackPoint)
+								With Track(intTrack).TrackPointArray(intTrackPoint)
 									' After the first non-lap match, only lap points are still
 									' compared, so a later lap point at the same coordinates
 									' replaces the earlier match.
 									If (Not blFound) Or (.IsLapPoint) Then
-										If (Track(intTrack).a(intTrackPoint).Latitude = intLat) And (Track(intTrack).a(intTrackPoint).Longitude = intLon) Then
+										If (Track(intTrack).TrackPointArray(intTrackPoint).Latitude = intLat) And (Track(intTrack).TrackPointArray(intTrackPoint).Longitude = intLon) Then
 											intFoundTrack = intTrack
 											intFoundTrackPoint = intTrackPoint
 											If .IsLapPoint Then
@@ -165,7 +165,7 @@ NoItemSelectedShortcuts:
 							'Don't set the first or last point as lap point
 						Else
 							OGPSFileSaved = False
-							With Track(intFoundTrack).a(intFoundTrackPoint)
+							With Track(intFoundTrack).TrackPointArray(intFoundTrackPoint)
 								.IsLapPoint = Not .IsLapPoint
 							End With
 							LapPointsChanged()
@@ -241,14 +241,14 @@ NoItemSelectedShortcuts:
 							If intLow = 0 Then intLow = .TrackPoints - 1
 							PointDown = intLow - 1
 							Do While PointDown >= 0
-								If .a(PointDown).IsLapPoint Then
+								If .TrackPointArray(PointDown).IsLapPoint Then
 									Exit Do
 								End If
 								PointDown -= 1
 							Loop
 							PointUp = PointDown + 1
 							Do While PointUp <= (.TrackPoints - 1)
-								If .a(PointUp).IsLapPoint Then
+								If .TrackPointArray(PointUp).IsLapPoint Then
 									Exit Do
 								End If
 								PointUp += 1
@@ -261,14 +261,14 @@ NoItemSelectedShortcuts:
 							If intHi = (.TrackPoints - 1) Then intHi = 0
 							PointUp = intHi + 1
 							Do While PointUp <= (.TrackPoints - 1)
-								If .a(PointUp).IsLapPoint Then
+								If .TrackPointArray(PointUp).IsLapPoint Then
 									Exit Do
 								End If
 								PointUp += 1
 							Loop
 							PointDown = PointUp - 1
 							Do While PointDown >= 0
-								If .a(PointDown).IsLapPoint Then
+								If .TrackPointArray(PointDown).IsLapPoint Then
 									Exit Do
 								End If
 								PointDown -= 1
@@ -290,7 +290,7 @@ NoItemSelectedShortcuts:
 							If intLow = 0 Then Exit Sub
 							PointDown = intLow - 1
 							Do While PointDown >= 0
-								If .a(PointDown).IsLapPoint Then
+								If .TrackPointArray(PointDown).IsLapPoint Then
 									Exit Do
 								End If
 								PointDown -= 1
@@ -301,7 +301,7 @@ NoItemSelectedShortcuts:
 							If intHi = (.TrackPoints - 1) Then Exit Sub
 							PointDown = intHi + 1
 							Do While PointDown <= (.TrackPoints - 1)
-								If .a(PointDown).IsLapPoint Then
+								If .TrackPointArray(PointDown).IsLapPoint Then
 									Exit Do
 								End If
 								PointDown += 1
@@ -316,7 +316,7 @@ NoItemSelectedShortcuts:
 									'Don't set the first or last point as lap point
 								Else
 									OGPSFileSaved = False
-									.a(PointDown).IsLapPoint = Not .a(PointDown).IsLapPoint
+									.TrackPointArray(PointDown).IsLapPoint = Not .TrackPointArray(PointDown).IsLapPoint
 									LapPointsChanged()
 								End If
 							End If

@@ -103,8 +103,8 @@ Partial Public Class frmMain
                         Dim n As Integer
                         Dim p As Integer
                         FindClosestPoint(viewX, viewY, n, p, False)
-                        txtLatitude.Text = Track(n).TrackPoint(p).Latitude.ToString
-                        txtLongitude.Text = Track(n).TrackPoint(p).Longitude.ToString
+                        txtLatitude.Text = Track(n).TrackPointArray(p).Latitude.ToString
+                        txtLongitude.Text = Track(n).TrackPointArray(p).Longitude.ToString
 
                     ' The two key flags are separate bits, so their sum is the same as combining
                     ' them with Or.
@@ -233,8 +233,8 @@ Partial Public Class frmMain
                             Dim n As Integer
                             Dim p As Integer
                             FindClosestPoint(viewXOriginal, viewYOriginal, n, p, False)
-                            txtLatitude.Text = Track(n).TrackPoint(p).Latitude.ToString
-                            txtLongitude.Text = Track(n).TrackPoint(p).Longitude.ToString
+                            txtLatitude.Text = Track(n).TrackPointArray(p).Latitude.ToString
+                            txtLongitude.Text = Track(n).TrackPointArray(p).Longitude.ToString
 
                         Else
 

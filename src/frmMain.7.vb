@@ -67,11 +67,8 @@ Partial Public Class frmMain
         Next
         cboGraphTrack.Items.AddRange(Text)
         lstTracks.Nodes.AddRange(ImageNode)
+        ' The bitmaps are not disposed: the image list may copy them only when it first draws.
         lstTracks.ImageList.Images.AddRange(Bitmap)
-
-        For i = 0 To Tracks - 1
-            Bitmap(i).Dispose()
-        Next
 
         'Restore top track
         If TopNode <> -1 And TopNode < Tracks Then

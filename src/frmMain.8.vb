@@ -16,7 +16,7 @@ Partial Public Class frmMain
             ' less than the number of lap points.
             Dim LapCount As Integer = -1
             For i As Integer = 0 To tr.TrackPoints - 1
-                If tr.Track(i).IsLapPoint Then
+                If tr.TrackPointArray(i).IsLapPoint Then
                     ' Only lap points strictly before the selection count, so a selected lap point
                     ' reports the number of the leg it ends. LastLapIndex stays 0 if there are
                     ' none.
@@ -27,7 +27,7 @@ Partial Public Class frmMain
                     LapCount += 1
                 End If
             Next
-            With tr.Track(PointDown)
+            With tr.TrackPointArray(PointDown)
                 txtTrackInformation.Text = "==== Track Point ====" & ControlChars.NewLine & ControlChars.NewLine & _
                     IIf(.IsLapPoint, "Lap Point:  " & IIf(PointDown = 0, "S", IIf(PointDown = tr.TrackPoints - 1, "F", LapNumber.ToString)) & ControlChars.NewLine & ControlChars.NewLine, "Leg:        " & LapNumber.ToString & " of " & LapCount.ToString & ControlChars.NewLine & ControlChars.NewLine) & _
                     "Time & Coordinates:" & ControlChars.NewLine & _
@@ -40,8 +40,8 @@ Partial Public Class frmMain
                     "==== Elapsed Values ====" & ControlChars.NewLine & ControlChars.NewLine & _
                     "Track Time: " & TimeSpan.FromSeconds(.ElapsedTime).ToString & ControlChars.NewLine & _
                     "Track Dist: " & Math.Round(.Distance).ToString & " m" & ControlChars.NewLine & ControlChars.NewLine & _
-                    "Lap Time:   " & TimeSpan.FromSeconds(.ElapsedTime - tr.Track(LastLapIndex).ElapsedTime).ToString & ControlChars.NewLine & _
-                    "Lap Dist:   " & Math.Round(.Distance - tr.Track(LastLapIndex).Distance).ToString & " m"
+                    "Lap Time:   " & TimeSpan.FromSeconds(.ElapsedTime - tr.TrackPointArray(LastLapIndex).ElapsedTime).ToString & ControlChars.NewLine & _
+                    "Lap Dist:   " & Math.Round(.Distance - tr.TrackPointArray(LastLapIndex).Distance).ToString & " m"
             End With
         Else : With tr
                 Dim TrackStart As Integer = Math.Min(PointDown, PointUp)
@@ -51,29 +51,29 @@ Partial Public Class frmMain
                 ' be lap points.
                 If TrackStart = 0 And TrackEnd = .TrackPoints - 1 Then
                     TrackType = "Entire Track"
-                ElseIf .Track(TrackStart).IsLapPoint And .Track(TrackEnd).IsLapPoint Then
+                ElseIf .TrackPointArray(TrackStart).IsLapPoint And .TrackPointArray(TrackEnd).IsLapPoint Then
                     Dim LapNumberStart, LapNumberEnd As Integer
                     ' Starting at -1 makes the first lap point (index 0) count as 0, matching the
                     ' "S" label.
                     LapNumberStart = -1 : LapNumberEnd = -1
                     Dim i As Integer
                     For i = 0 To TrackStart
-                        If .Track(i).IsLapPoint Then LapNumberStart += 1
+                        If .TrackPointArray(i).IsLapPoint Then LapNumberStart += 1
                     Next
                     LapNumberEnd = LapNumberStart
                     ' After the first loop, i is TrackStart + 1, so this continues from the next
                     ' point and does not count the start lap point twice.
                     For i = i To TrackEnd
-                        If .Track(i).IsLapPoint Then LapNumberEnd += 1
+                        If .TrackPointArray(i).IsLapPoint Then LapNumberEnd += 1
                     Next
                     TrackType = "Lap Points " & IIf(TrackStart = 0, "S", LapNumberStart.ToString) & "-" & IIf(TrackEnd = .TrackPoints - 1, "F", LapNumberEnd.ToString)
                 Else : TrackType = "Track Segment"
                 End If
                 ' Time comes from the point timestamps, while distance comes from the cumulative
                 ' Distance field.
-                Dim TrackTime As TimeSpan = .Track(TrackEnd).Time.Subtract(.Track(TrackStart).Time)
+                Dim TrackTime As TimeSpan = .TrackPointArray(TrackEnd).Time.Subtract(.TrackPointArray(TrackStart).Time)
                 Dim TimeInSeconds As Double = TrackTime.TotalSeconds
-                Dim TrackDistance As Double = .Track(TrackEnd).Distance - .Track(TrackStart).Distance
+                Dim TrackDistance As Double = .TrackPointArray(TrackEnd).Distance - .TrackPointArray(TrackStart).Distance
                 Dim SpeedMin As Double = Double.MaxValue, SpeedMax As Double = Double.MinValue
                 Dim ElevationTotal As Double = 0
                 Dim ElevationMin As Double = Double.MaxValue, ElevationMax As Double = Double.MinValue
@@ -98,7 +98,7 @@ Partial Public Class frmMain
                             End If
                         End With
                     End If
-                    With .Track(i)
+                    With .TrackPointArray(i)
                         If .Elevation < ElevationMin Then ElevationMin = .Elevation
                         If .Elevation > ElevationMax Then ElevationMax = .Elevation
                         If .HeartRate < HeartRateMin Then HeartRateMin = .HeartRate
@@ -110,7 +110,7 @@ Partial Public Class frmMain
                 Dim SpeedAvg As Double = TrackDistance / TimeInSeconds
                 Dim ElevationAvg As Double = ElevationTotal / TimeInSeconds
                 Dim HeartRateAvg As Double = HeartRateTotal / TimeInSeconds
-                Dim StraightLineDistance As Double = .CalculateDistance(.Track(TrackStart), .Track(TrackEnd))
+                Dim StraightLineDistance As Double = .CalculateDistance(.TrackPointArray(TrackStart), .TrackPointArray(TrackEnd))
                 Dim StraightLineSpeed As Double = StraightLineDistance / TimeInSeconds
                 txtTrackInformation.Text = "==== " & TrackType & " ====" & ControlChars.NewLine & ControlChars.NewLine & _
                     "Time:       " & TimeSpan.FromSeconds(TimeInSeconds).ToString & ControlChars.NewLine & _
@@ -133,8 +133,8 @@ Partial Public Class frmMain
                     "Speed:      " & Math.Round(StraightLineSpeed * 3.6, 2).ToString & " km/h" & ControlChars.NewLine & _
                     "Pace:       " & IIf(StraightLineSpeed = 0, "", PaceString(StraightLineSpeed) & " /km") & ControlChars.NewLine & ControlChars.NewLine & _
                     "==== Start/Finish ====" & ControlChars.NewLine & ControlChars.NewLine & _
-                    "S: " & .Track(TrackStart).Time.ToString & ControlChars.NewLine & _
-                    "F: " & .Track(TrackEnd).Time.ToString & ControlChars.NewLine
+                    "S: " & .TrackPointArray(TrackStart).Time.ToString & ControlChars.NewLine & _
+                    "F: " & .TrackPointArray(TrackEnd).Time.ToString & ControlChars.NewLine
             End With
         End If : tr = Nothing
         If UpdateImmediately Then txtTrackInformation.Update()

@@ -22,7 +22,6 @@ Partial Public Class frmMain
 
 #Region "Control"
 
-    Dim WithEvents GraphView As MapView
 
 #End Region
 
@@ -179,8 +178,8 @@ Partial Public Class frmMain
                 Select Case SelectedGraphType
                     ' The graph length is taken from the last point, so the track must have at
                     ' least one point.
-                    Case GraphTypeEnum.Time : GraphLength = .a(.TrackPoints - 1).ElapsedTime
-                    Case GraphTypeEnum.Distance : GraphLength = .a(.TrackPoints - 1).Distance
+                    Case GraphTypeEnum.Time : GraphLength = .TrackPointArray(.TrackPoints - 1).ElapsedTime
+                    Case GraphTypeEnum.Distance : GraphLength = .TrackPointArray(.TrackPoints - 1).Distance
                 End Select
 
                 GraphPath = New List(Of PointF)
@@ -189,8 +188,8 @@ Partial Public Class frmMain
                 Dim Point As Integer
                 For Point = 0 To .TrackPoints - 1
                     Select Case SelectedGraphType
-                        Case GraphTypeEnum.Time : Measurement = .a(Point).ElapsedTime
-                        Case GraphTypeEnum.Distance : Measurement = .a(Point).Distance
+                        Case GraphTypeEnum.Time : Measurement = .TrackPointArray(Point).ElapsedTime
+                        Case GraphTypeEnum.Distance : Measurement = .TrackPointArray(Point).Distance
                     End Select
                     ' Maps a time or distance to graph pixels, scaled by zoom and shifted by
                     ' scroll. Example: Left 40, Width 500, zoom 2, PicX 300, halfway along gives
@@ -215,11 +214,11 @@ Partial Public Class frmMain
                                     MeasurementValue = .TrackSegment(Point).Speed
                                 End If
                             Case MeasurementEnum.PointSpeed
-                                MeasurementValue = .a(Point).Speed
+                                MeasurementValue = .TrackPointArray(Point).Speed
                             Case MeasurementEnum.Elevation
-                                MeasurementValue = .a(Point).Elevation
+                                MeasurementValue = .TrackPointArray(Point).Elevation
                             Case MeasurementEnum.HeartRate
-                                MeasurementValue = .a(Point).HeartRate
+                                MeasurementValue = .TrackPointArray(Point).HeartRate
                         End Select
 
                         ' Low maps to the bottom edge and Low + ValueRange to the top.
@@ -227,7 +226,7 @@ Partial Public Class frmMain
                         GraphPath.Add(New PointF(MeasurementX, MeasurementY))
                     End If
 
-                    If .a(Point).IsLapPoint Then
+                    If .TrackPointArray(Point).IsLapPoint Then
                         If MeasurementX >= PlottingArea.Left And MeasurementX <= PlottingArea.Right Then
                             ImageDestination.Graphics.DrawLine(Pen, MeasurementX, PlottingArea.Top, MeasurementX, PlottingArea.Bottom)
 
@@ -261,8 +260,8 @@ Partial Public Class frmMain
                     ActivePointLow = Min(PointDown, PointUp)
                     ActivePointHigh = Max(PointDown, PointUp)
                     Select Case SelectedGraphType
-                        Case GraphTypeEnum.Time : RangeLow = .a(ActivePointLow).ElapsedTime : RangeHigh = .a(ActivePointHigh).ElapsedTime
-                        Case GraphTypeEnum.Distance : RangeLow = .a(ActivePointLow).Distance : RangeHigh = .a(ActivePointHigh).Distance
+                        Case GraphTypeEnum.Time : RangeLow = .TrackPointArray(ActivePointLow).ElapsedTime : RangeHigh = .TrackPointArray(ActivePointHigh).ElapsedTime
+                        Case GraphTypeEnum.Distance : RangeLow = .TrackPointArray(ActivePointLow).Distance : RangeHigh = .TrackPointArray(ActivePointHigh).Distance
                     End Select
 
                     PointX = PlottingArea.Left + RangeLow / GraphLength * PlottingArea.Width * ImageDestination.ZoomFactor - ImageDestination.PicX
@@ -572,10 +571,10 @@ Partial Public Class frmMain
                     ' Once a lap point lies within its marker radius, only lap points are compared
                     ' from then on. Resetting the limit makes that lap point win even if a plain
                     ' point was nearer.
-                    If LapPointFound = False Or .a(SearchPoint).IsLapPoint Then
+                    If LapPointFound = False Or .TrackPointArray(SearchPoint).IsLapPoint Then
                         DistanceBetweenPoints = (ClickX - .TrackXY(SearchPoint).X) ^ 2 + (ClickY - .TrackXY(SearchPoint).Y) ^ 2
 
-                        If .a(SearchPoint).IsLapPoint Then
+                        If .TrackPointArray(SearchPoint).IsLapPoint Then
                             If LapPointFound = False And DistanceBetweenPoints <= SearchRange Then
                                 LapPointFound = True
                                 DistanceToPointLimit = Single.MaxValue
@@ -609,10 +608,10 @@ Partial Public Class frmMain
         TrackNumber = ActiveTrack
         With Track(TrackNumber)
             For SearchPoint = 0 To .TrackPoints - 1
-                If Not Graph_Lap_Search Or .a(SearchPoint).IsLapPoint Then
+                If Not Graph_Lap_Search Or .TrackPointArray(SearchPoint).IsLapPoint Then
                     Select Case SelectedGraphType
-                        Case GraphTypeEnum.Time : PointX = .a(SearchPoint).ElapsedTime
-                        Case GraphTypeEnum.Distance : PointX = .a(SearchPoint).Distance
+                        Case GraphTypeEnum.Time : PointX = .TrackPointArray(SearchPoint).ElapsedTime
+                        Case GraphTypeEnum.Distance : PointX = .TrackPointArray(SearchPoint).Distance
                     End Select
                     ' Uses the same mapping as DrawGraph, but with the graph view's zoom and
                     ' scroll.
@@ -620,7 +619,7 @@ Partial Public Class frmMain
 
                     DistanceBetweenPoints = Abs(ClickX - PointX)
 
-                    If .a(SearchPoint).IsLapPoint Then
+                    If .TrackPointArray(SearchPoint).IsLapPoint Then
                         ' A lap bar within half its width wins over plain points, as on the map. A
                         ' click above the plotting area searches lap points only, since that strip
                         ' holds the lap labels.
