@@ -381,6 +381,10 @@ NoItemSelectedShortcuts:
 		tabCircles.Show()
 		tabPlayback.Show()
 		tabTrack.Show()
+		' Selecting a tab hides only the page selected before, so the other shown pages go now.
+		For Each Page As TabPage In TabControl1.TabPages
+			If Not Page.Equals(TabControl1.SelectedTab) Then Page.Hide()
+		Next
 		SplitContainer2.Panel2Collapsed = True
 
 		MapView = New MapView(picMain, HScrollBar1, VScrollBar1, ZoomFactorToolStripComboBox)

@@ -136,6 +136,26 @@ Partial Public Class frmMain
         DrewPicture = True
     End Sub
 
+    Private Sub GraphView_DrawPicture() Handles GraphView.DrawPicture
+        ' Drawing is skipped while AddTrack is collecting tracks, as for the map.
+        If NewTracks Then
+            Exit Sub
+        End If
+
+        ' The margins hold the value labels at the sides, the lap labels above and the time or
+        ' distance labels below.
+        PlottingArea = New RectangleF(GraphHSpace, GraphVSpace, picGraph.Width - 2 * GraphHSpace, picGraph.Height - 2 * GraphVSpace)
+
+        ' The graph scrolls horizontally only.
+        GraphView.MapWidth = CInt(PlottingArea.Width * GraphView.ZoomFactor)
+        GraphView.MapHeight = CInt(PlottingArea.Height)
+        GraphView.SetScrollBars()
+
+        DrawGraph(GraphView.ImageDestination())
+
+        GraphView.Render()
+    End Sub
+
     Private Sub NewOGPSFile(ByRef ProcessChanges As Boolean)
         ClearMapImage()
         ClearCalibration()
