@@ -37,13 +37,13 @@ Public Class TrackListing
     End Function
 
     Public Overrides Function toString() As String
-        ' Shows only the part of the path after the last backslash. InStrRev returns 0 when there
+        ' Shows only the part of the path after the last directory separator. InStrRev returns 0 when there
         ' is none, so the whole path is kept.
-        Return Mid(File, InStrRev(File, "\") + 1) & " > " & TrackName & " (" & EncodeDateTime(TrackDate.ToLocalTime, "yyyy-MM-dd HH:mm:ss") & ")"
+        Return Mid(File, InStrRev(File, IO.Path.DirectorySeparatorChar) + 1) & " > " & TrackName & " (" & EncodeDateTime(TrackDate.ToLocalTime, "yyyy-MM-dd HH:mm:ss") & ")"
     End Function
 
     Public Function NameForTrack() As String
-        Return Mid(File, InStrRev(File, "\") + 1) & " > " & TrackName
+        Return Mid(File, InStrRev(File, IO.Path.DirectorySeparatorChar) + 1) & " > " & TrackName
     End Function
 
 End Class

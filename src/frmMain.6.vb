@@ -295,16 +295,16 @@ Partial Public Class frmMain
         End If
 
         ' if it looks like the map image file path has been saved to file as an absolute path, look for the file in the absolute path given
-        If MapImageFile.Contains("\") Then
+        If MapImageFile.Contains(IO.Path.DirectorySeparatorChar) Then
             If My.Computer.FileSystem.FileExists(MapImageFile) Then
                 PossibleMapImageFile = MapImageFile
             Else
                 ' otherwise, see if the file is located in the same directory as the OGPS file in question
-                PossibleMapImageFile = (Mid(File, 1, InStrRev(File, "\")) & Mid(MapImageFile, InStrRev(MapImageFile, "\") + 1))
+                PossibleMapImageFile = (Mid(File, 1, InStrRev(File, IO.Path.DirectorySeparatorChar)) & Mid(MapImageFile, InStrRev(MapImageFile, IO.Path.DirectorySeparatorChar) + 1))
             End If
         Else
-            ' otherwise, the map image path has been saved as a relative path and doesn't contain a "\" character, so we just look in the same directory as the OGPS file
-            PossibleMapImageFile = (Mid(File, 1, InStrRev(File, "\")) & MapImageFile)
+            ' otherwise, the map image path has been saved as a relative path and doesn't contain a directory separator, so we just look in the same directory as the OGPS file
+            PossibleMapImageFile = (Mid(File, 1, InStrRev(File, IO.Path.DirectorySeparatorChar)) & MapImageFile)
         End If
 
         ' open the map image if we found it, or ask the user to manually look for it
@@ -336,11 +336,11 @@ Partial Public Class frmMain
             Writer.WriteLine("File format version: 4")
 
             ' write map file
-            If Mid(File, 1, InStrRev(File, "\")) = Mid(MapImageFile, 1, InStrRev(MapImageFile, "\")) Then
+            If Mid(File, 1, InStrRev(File, IO.Path.DirectorySeparatorChar)) = Mid(MapImageFile, 1, InStrRev(MapImageFile, IO.Path.DirectorySeparatorChar)) Then
                 ' When the map sits in the same directory as the project, only its name is
                 ' written. For example, C:\maps\a.ogps with C:\maps\m.jpg writes "m.jpg", which
                 ' OpenOGPSFile then looks for beside the project.
-                Writer.WriteLine(Mid(MapImageFile, InStrRev(MapImageFile, "\") + 1))
+                Writer.WriteLine(Mid(MapImageFile, InStrRev(MapImageFile, IO.Path.DirectorySeparatorChar) + 1))
             Else
                 Writer.WriteLine(MapImageFile)
             End If
@@ -442,8 +442,8 @@ Partial Public Class frmMain
         If OGPSFile = "" Then
             Me.Text = OGPSFile & "Untitled - OGPS"
         Else
-            ' The title shows only the part after the last "\".
-            Me.Text = Mid(File, InStrRev(OGPSFile, "\") + 1) & " - OGPS"
+            ' The title shows only the part after the last directory separator.
+            Me.Text = Mid(File, InStrRev(OGPSFile, IO.Path.DirectorySeparatorChar) + 1) & " - OGPS"
         End If
     End Sub
 

@@ -20,24 +20,63 @@ Module UI
     ''' <summary>The text of each modal window that was answered.</summary>
     Public Boxes As New List(Of String)
     Private WithEvents Watcher As Timer
+    Private Seen As New HashSet(Of Form)
 
-    ''' <summary>The main window, started once with the given command line and then cleared.</summary>
-    Function Program(ParamArray CommandLine() As String) As frmMain
+    ''' <summary>The main window, started once and then cleared as File > New clears it.</summary>
+    Function Program() As frmMain
+        Answer = Nothing
+        Boxes.Clear()
         Dim f As frmMain = DefaultForm("frmMain")
-        If Not f.Visible Then
-            Dim App As Object = GetType(frmMain).Assembly.GetType("OGPS.My.MyProject").GetProperty("Application", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
-            App.GetType().GetProperty("InternalCommandLine", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(App, New ReadOnlyCollection(Of String)(CommandLine))
-            Watcher = New Timer With {.Interval = 50}
-            Watcher.Start()
-            f.Show()
-        Else
-            Answer = Nothing
-            Boxes.Clear()
-            Invoke(f, "SetOGPSFile", "", True)
-            Invoke(f, "NewOGPSFile", True)
-        End If
+        If Not f.Visible Then Return Restart()
+        Invoke(f, "SetOGPSFile", "", True)
+        Invoke(f, "NewOGPSFile", True)
         Pump()
         Return f
+    End Function
+
+    ''' <summary>Starts the main window anew with the given command line.</summary>
+    Function Restart(ParamArray CommandLine() As String) As frmMain
+        Dim MyProject As Type = GetType(frmMain).Assembly.GetType("OGPS.My.MyProject")
+        Dim App As Object = MyProject.GetProperty("Application", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
+        App.GetType().GetProperty("InternalCommandLine", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(App, New ReadOnlyCollection(Of String)(CommandLine))
+        If Watcher Is Nothing Then
+            Watcher = New Timer With {.Interval = 50}
+            Watcher.Start()
+        End If
+        Dim Forms As Object = MyProject.GetProperty("Forms", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
+        Forms.GetType().GetProperty("frmMain").SetValue(Forms, Nothing)
+        Dim f As frmMain = DefaultForm("frmMain")
+        f.Show()
+        Pump()
+        Return f
+    End Function
+
+    ''' <summary>An answer that picks the file in a file dialog and every track in frmSelectTracks.</summary>
+    Function Choosing(ByVal Dialog As FileDialog, ByVal File As String) As Func(Of Form, DialogResult)
+        Dialog.InitialDirectory = IO.Path.GetDirectoryName(File)
+        Dim Ticks As Integer = 0
+        Return Function(Box As Form)
+                   If TypeOf Box Is frmSelectTracks Then Return SelectAllTracks(Box)
+                   ' The dialog lists its folder in the background first: it is answered after that.
+                   Ticks += 1
+                   If Ticks < 6 Then Return DialogResult.None
+                   Ticks = 0
+                   CType(Member(Dialog, "fileNameComboBox"), ComboBox).Text = File
+                   CType(Member(Dialog, "openSaveButton"), Button).PerformClick()
+                   Return DialogResult.None
+               End Function
+    End Function
+
+    ''' <summary>A folder of its own for the files a test writes.</summary>
+    Function TempFolder() As String
+        Dim Folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "ogps-tests", Guid.NewGuid().ToString("N"))
+        IO.Directory.CreateDirectory(Folder)
+        Return Folder
+    End Function
+
+    ''' <summary>The program's own settings (My.Settings).</summary>
+    Function Settings() As Object
+        Return GetType(frmMain).Assembly.GetType("OGPS.My.MySettings").GetProperty("Default").GetValue(Nothing)
     End Function
 
     Function DefaultForm(ByVal Name As String) As Form
@@ -60,9 +99,13 @@ Module UI
     ''' <summary>A private field or property of the target.</summary>
     Function Member(ByVal Target As Object, ByVal Name As String) As Object
         Const Flags As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance
-        Dim Field As FieldInfo = Target.GetType().GetField(Name, Flags)
+        Dim Owner As Type = Target.GetType()
+        Do While Owner.GetField(Name, Flags) Is Nothing And Owner.GetProperty(Name, Flags) Is Nothing
+            Owner = Owner.BaseType
+        Loop
+        Dim Field As FieldInfo = Owner.GetField(Name, Flags)
         If Field IsNot Nothing Then Return Field.GetValue(Target)
-        Return Target.GetType().GetProperty(Name, Flags).GetValue(Target)
+        Return Owner.GetProperty(Name, Flags).GetValue(Target)
     End Function
 
     Sub SetMember(ByVal Target As Object, ByVal Name As String, ByVal Value As Object)
@@ -84,14 +127,22 @@ Module UI
     End Function
 
     Private Sub Watcher_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Watcher.Tick
+        Dim Open As New List(Of Form)
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
             If f.Modal And f.Visible Then
+                Open.Add(f)
                 Dim Text As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
-                Boxes.Add(If(Text Is Nothing, f.Text, Text.GetValue(f)))
-                Dim Result As DialogResult = If(Answer Is Nothing, DialogResult.Cancel, Answer(f))
-                If Result <> DialogResult.None Then f.DialogResult = Result
+                If Seen.Add(f) Then Boxes.Add(If(Text Is Nothing, f.Text, Text.GetValue(f)))
+                Try
+                    Dim Result As DialogResult = If(Answer Is Nothing, DialogResult.Cancel, Answer(f))
+                    If Result <> DialogResult.None Then f.DialogResult = Result
+                Catch ex As Exception
+                    Boxes.Add(ex.Message)
+                    f.DialogResult = DialogResult.Cancel
+                End Try
             End If
         Next
+        Seen.IntersectWith(Open)
     End Sub
 
 End Module
