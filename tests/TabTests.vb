@@ -295,6 +295,12 @@ Public Class TabTests
             Assert.Equal(4.0F, f.Display.TrackChecked.Width)
             Assert.Equal("4", f.Display.TrackChecked.txtWidth.Text)
 
+            ' Ctrl+Alt+C copies the settings text and Ctrl+Alt+V pastes it back.
+            Invoke(Settings, "frmDisplaySettings_KeyDown", Settings, New KeyEventArgs(Keys.Control Or Keys.Alt Or Keys.C))
+            f.Display.TrackChecked.txtWidth.Text = "5"
+            Invoke(Settings, "frmDisplaySettings_KeyDown", Settings, New KeyEventArgs(Keys.Control Or Keys.Alt Or Keys.V))
+            Assert.Equal(4.0F, f.Display.TrackChecked.Width)
+
             ' The settings text: anything that is not the settings is refused and changes nothing.
             Assert.False(f.Display.Load("Track/Graph Colors: (1, 2)"))
             Assert.Equal(3, Colors.Count)
