@@ -427,7 +427,7 @@ NoItemSelectedShortcuts:
 	''' </summary>
 	Public Sub Form_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseWheel
 		Dim m As MapView
-		If MouseWithinMap(PointToScreen(New Point(e.X, e.Y))) Then
+		If MouseWithinMap(MousePosition) Then
 			m = MapView
 		Else
 			m = GraphView

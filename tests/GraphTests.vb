@@ -30,6 +30,12 @@ Public Class GraphTests
         Assert.Equal(CInt(Area.Width * 1.5), View.MapWidth)
         Assert.Equal(0, View.PicY)
         Assert.True(CType(Member(f, "HScrollBar2"), HScrollBar).Enabled)
+
+        ' The wheel zooms the view under the mouse pointer.
+        Cursor.Position = Graph.PointToScreen(New Point(Graph.Width \ 2, Graph.Height \ 2))
+        f.Form_MouseWheel(f, New MouseEventArgs(MouseButtons.None, 0, 0, 0, 120))
+        Assert.Equal(2.0F, View.ZoomFactor)
+        Assert.Equal(1.0F, CType(Member(f, "MapView"), MapView).ZoomFactor)
     End Sub
 
     <Fact>
