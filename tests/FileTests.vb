@@ -220,6 +220,7 @@ Public Class FileTests
         Answer = Function(Box) DialogResult.No
         CType(Member(f, "ShowTrackListToolStripMenuItem"), ToolStripMenuItem).Checked = False
         CType(Member(f, "cboPlaybackSpeed"), ComboBox).SelectedItem = "2X"
+        f.Display.Load(f.Display.Save.Replace("Tracks (Checked): 255, 0, 0, 0, 0, 4", "Tracks (Checked): 255, 0, 0, 0, 0, 9"))
         Click(f, "ExitToolStripMenuItem_Click")
         Assert.True(f.IsDisposed)
         Assert.False(Settings.ShowTrackList)
@@ -227,6 +228,7 @@ Public Class FileTests
             f = Restart()
             Assert.False(CType(Member(f, "ShowTrackListToolStripMenuItem"), ToolStripMenuItem).Checked)
             Assert.Equal("2X", CType(Member(f, "cboPlaybackSpeed"), ComboBox).SelectedItem)
+            Assert.Equal(9.0F, f.Display.TrackChecked.Width)
         Finally
             Settings.Reset()
             Restart()
