@@ -188,6 +188,14 @@ Public Class TabTests
 
         Key(f, Keys.Home)
         Assert.Equal(0, Member(f, "PointDown"))
+        ' Ctrl goes by laps: the waypoint made point 6 a lap point.
+        Key(f, Keys.Control Or Keys.PageDown)
+        Assert.Equal(6, Member(f, "PointDown"))
+        Assert.Equal(12, Member(f, "PointUp"))
+        Assert.StartsWith("==== Lap Points 1-F ====", Text(f, "txtTrackInformation"))
+        Key(f, Keys.Control Or Keys.Home)
+        Assert.Equal(0, Member(f, "PointDown"))
+        Assert.Equal(12, Member(f, "PointUp"))
         Key(f, Keys.Escape)
         Assert.Equal(-1, Member(f, "PointDown"))
         Key(f, Keys.PageDown)
@@ -218,6 +226,13 @@ Public Class TabTests
         Invoke(f, "lstTracks_AfterLabelEdit", List, New NodeLabelEditEventArgs(List.Nodes(0), "Renamed"))
         Assert.Equal("Renamed", Tracks(f)(0).Name)
         Assert.Equal("Renamed", CType(Member(f, "cboGraphTrack"), ToolStripComboBox).Items(0))
+
+        Answer = Function(Box)
+                     CType(Member(f, "ColorDialog1"), ColorDialog).Color = Color.Blue
+                     Return DialogResult.OK
+                 End Function
+        Invoke(f, "TrackChangeColorToolStripMenuItem_Click", Nothing, EventArgs.Empty)
+        Assert.Equal(Color.Blue.ToArgb, Tracks(f)(0).Color.ToArgb)
 
         Invoke(f, "TrackMoveDownToolStripMenuItem_Click", Nothing, EventArgs.Empty)
         Assert.Equal("Renamed", Tracks(f)(1).Name)
