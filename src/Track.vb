@@ -561,6 +561,7 @@ Public Class Track
         Dim Clock As Date = ZeroTime.AddMilliseconds(PlaybackTime)
         Dim PointTo As Integer = TrackPoints - 1
         Dim SegmentColor As Color
+        Dim TrackPen As Pen
         Dim i As Integer
 
         If BaseLayer Then PointFrom = 0
@@ -582,16 +583,16 @@ Public Class Track
             End If
         End If
 
-        Using TrackPen As New Pen(DrawingColor, Feature.Width)
-            TrackPen.StartCap = Drawing2D.LineCap.Round
-            TrackPen.EndCap = Drawing2D.LineCap.Round
-            For i = PointFrom To PointTo - 1
-                If SingleColor Then SegmentColor = DrawingColor Else SegmentColor = TrackSegment(i).Color
-                TrackPen.Color = System.Drawing.Color.FromArgb(Feature.Opacity, SegmentColor)
-                ImageDestination.Graphics.DrawLine(TrackPen, ScreenPoint(ImageDestination, TrackXY(i).X, TrackXY(i).Y),
-                                                   ScreenPoint(ImageDestination, TrackXY(i + 1).X, TrackXY(i + 1).Y))
-            Next i
-        End Using
+        TrackPen = New Pen(DrawingColor, Feature.Width)
+        TrackPen.StartCap = Drawing2D.LineCap.Round
+        TrackPen.EndCap = Drawing2D.LineCap.Round
+        For i = PointFrom To PointTo - 1
+            If SingleColor Then SegmentColor = DrawingColor Else SegmentColor = TrackSegment(i).Color
+            TrackPen.Color = System.Drawing.Color.FromArgb(Feature.Opacity, SegmentColor)
+            ImageDestination.Graphics.DrawLine(TrackPen, ScreenPoint(ImageDestination, TrackXY(i).X, TrackXY(i).Y),
+                                               ScreenPoint(ImageDestination, TrackXY(i + 1).X, TrackXY(i + 1).Y))
+        Next i
+        TrackPen.Dispose()
         PointFrom = Math.Max(PointFrom, PointTo)
 
     End Sub

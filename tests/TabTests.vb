@@ -129,7 +129,11 @@ Public Class TabTests
         Assert.Equal(First.StartTime.AddMinutes(5).ToLongTimeString, Text(f, "lblTimeOfDay"))
         Assert.Equal("00:05:00", Text(f, "lblCourseTime"))
         Assert.True(First.Playback)
+        ' The second track starts later: none of it is drawn yet.
         Assert.False(Second.Playback)
+        Dim View As MapView = Member(f, "MapView"), Top As Track.TrackXYPoint = Second.TrackXY(3)
+        Dim Shown As Bitmap = CType(Member(f, "picMain"), PictureBox).Image
+        Assert.Equal(CType(Member(f, "BackgroundColor"), Color).ToArgb, Shown.GetPixel(Top.X * View.ZoomFactor - View.PicX, Top.Y * View.ZoomFactor - View.PicY).ToArgb)
 
         Dim Speed As ComboBox = Member(f, "cboPlaybackSpeed")
         Speed.SelectedItem = "2X"
@@ -361,22 +365,13 @@ Public Class TabTests
     <Fact>
     Public Sub HelpPagesGoToTheBrowserAndFileTypesToTheRegistry()
         Dim f As frmMain = Program()
-        ' Mono runs the page's URL as a program, looked for first in the working directory: the
-        ' stand-in browser stands there under the URL of the version the program reports.
-        Dim App As Object = GetType(frmMain).Assembly.GetType("OGPS.My.MyProject").GetProperty("Application", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
-        Dim Info As ApplicationServices.AssemblyInfo = App.GetType().GetProperty("Info").GetValue(App)
-        Dim Version As String = Info.Version.ToString(3)
-        Dim Folder As String = TempFolder()
-        Dim Site As String = IO.Path.Combine(Folder, "http:", "www.trackviewer.example", "OGPS", Version)
-        IO.Directory.CreateDirectory(Site)
-        Dim Log As String = IO.Path.Combine(Folder, "browser.log")
+        ' As the README start command does, stubs/ goes on PATH: Mono runs the page's URL as a
+        ' program, and the stand-in browser stands there under the URL.
+        Dim Log As String = IO.Path.Combine(TempFolder(), "browser.log")
         Environment.SetEnvironmentVariable("OGPS_BROWSER_LOG", Log)
-        Dim SavedFolder As String = Environment.CurrentDirectory
-        Environment.CurrentDirectory = Folder
+        Dim SavedPath As String = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", IO.Path.GetFullPath(Data("../../../../../stubs")) & IO.Path.PathSeparator & SavedPath)
         Try
-            For Each Page As String In {"Help", "Updates", "Donate"}
-                IO.File.Copy(IO.Path.Combine(Data(""), "../../../../../stubs/browser"), IO.Path.Combine(Site, Page & ".html"))
-            Next
             For Each Item As String In {"OnlineHelp", "CheckForUpdates", "Donate"}
                 Invoke(f, Item & "ToolStripMenuItem_Click", Nothing, EventArgs.Empty)
             Next
@@ -385,20 +380,26 @@ Public Class TabTests
                 Threading.Thread.Sleep(100)
             Next
         Finally
-            Environment.CurrentDirectory = SavedFolder
+            Environment.SetEnvironmentVariable("PATH", SavedPath)
         End Try
         ' The three browsers run side by side, so their lines come in any order.
-        Assert.Equal({"Donate", "Help", "Updates"}.Select(Function(Page) "browser: http://www.trackviewer.example/OGPS/" & Version & "/" & Page & ".html"), IO.File.ReadAllLines(Log).OrderBy(Function(Line) Line))
+        Assert.Equal({"Donate", "Help", "Updates"}.Select(Function(Page) "browser: http://www.trackviewer.example/OGPS/1.0.0/" & Page & ".html"), IO.File.ReadAllLines(Log).OrderBy(Function(Line) Line))
 
         Answer = Function(Box) DialogResult.Yes
         Invoke(f, "GPXFilesToolStripMenuItem_Click", Nothing, EventArgs.Empty)
-        Dim Classes As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Classes")
-        Assert.Equal("OGPS.File", Classes.OpenSubKey(".gpx").GetValue(""))
-        Assert.Contains("""%1""", CStr(Classes.OpenSubKey("OGPS.File\shell\open\command").GetValue("")))
+        Dim Classes As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Classes", True)
+        Try
+            Assert.Equal("OGPS.File", Classes.OpenSubKey(".gpx").GetValue(""))
+            Assert.Contains("""%1""", CStr(Classes.OpenSubKey("OGPS.File\shell\open\command").GetValue("")))
+        Finally
+            For Each Key As String In {".ogps", ".gpx", ".tcx", "OGPS.File"}
+                Classes.DeleteSubKeyTree(Key, False)
+            Next
+        End Try
 
         Boxes.Clear()
         Invoke(f, "AboutOGPSToolStripMenuItem_Click", Nothing, EventArgs.Empty)
-        Assert.StartsWith("OGPS Version " & Version, Boxes.Single)
+        Assert.StartsWith("OGPS Version 1.0.0", Boxes.Single)
     End Sub
 
     <Fact>
@@ -406,10 +407,14 @@ Public Class TabTests
         Dim f As frmMain = ProgramOn("tabCalibration", "course.ogps")
         Dim View As MapView = Member(f, "MapView")
         Dim Picture As PictureBox = Member(f, "picMain")
-        For i As Integer = 1 To 4
+        For i As Integer = 1 To 3
             Key(f, Keys.Oemplus)
         Next
+        ' A zoom step keeps the centre of the view.
+        Dim Centre As Double = (View.PicX + Picture.Width / 2) / View.ZoomFactor
+        Key(f, Keys.Oemplus)
         Assert.Equal(4.0F, View.ZoomFactor)
+        Assert.InRange((View.PicX + Picture.Width / 2) / View.ZoomFactor, Centre - 1, Centre + 1)
         Dim Before As Integer = View.PicX
         Key(f, Keys.Right)
         Assert.InRange(View.PicX, Before + Picture.Width \ 4 - 1, Before + Picture.Width \ 4 + 1)

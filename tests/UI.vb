@@ -39,6 +39,8 @@ Module UI
         Dim MyProject As Type = GetType(frmMain).Assembly.GetType("OGPS.My.MyProject")
         Dim App As Object = MyProject.GetProperty("Application", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
         App.GetType().GetProperty("InternalCommandLine", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(App, New ReadOnlyCollection(Of String)(CommandLine))
+        ' The program reports its own version, not the test runner's.
+        GetType(ApplicationServices.ApplicationBase).GetField("m_AssemblyInfo", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(App, New ApplicationServices.AssemblyInfo(GetType(frmMain).Assembly))
         If Watcher Is Nothing Then
             Watcher = New Timer With {.Interval = 50}
             Watcher.Start()
