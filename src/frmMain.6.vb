@@ -213,8 +213,8 @@ Partial Public Class frmMain
                 NewOGPSFile(False)
 
                 MapImageFile = r.ReadLine
-                ' Only version 3 stores this extra line, and it is read and discarded.
-                If FileFormatVersion = 3 Then
+                ' Versions 1 to 3 store this extra line, and it is read and discarded.
+                If FileFormatVersion <= 3 Then
                     ' named "pixels per kilometer" in earlier file formats
                     r.ReadLine()
                 End If
@@ -566,6 +566,7 @@ Partial Public Class frmMain
         End With
         BackgroundColor = bmpTemp.GetPixel(0, 0)
         bmpTemp.Dispose()
+        bshSolidBrush.Dispose()
     End Sub
 
     Private Sub ExportImage(ByRef ImageDestination As ImageDestinationStructure)

@@ -61,8 +61,10 @@ Partial Public Class frmMain
             Bitmap(i) = New Drawing.Bitmap(16, 16)
 
             Dim g As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(Bitmap(i))
-            g.DrawLine(New Pen(Track(i).Color, 4), 0, 8, 16, 8)
+            Dim p As New Pen(Track(i).Color, 4)
+            g.DrawLine(p, 0, 8, 16, 8)
             g.Dispose() : g = Nothing
+            p.Dispose() : p = Nothing
 
         Next
         cboGraphTrack.Items.AddRange(Text)

@@ -106,6 +106,7 @@ Partial Public Class frmMain
             FreehandPen.LineJoin = Drawing2D.LineJoin.Round
             FreehandPen.StartCap = Drawing2D.LineCap.Round
             ImageDestination.Graphics.DrawLines(FreehandPen, ScreenPoints.ToArray)
+            FreehandPen.Dispose()
         End If
     End Sub
 
@@ -122,20 +123,24 @@ Partial Public Class frmMain
 
     Private Sub DrawFeatureOnScreenWithColor(ByRef ImageDestination As ImageDestinationStructure, ByVal x As Single, ByVal y As Single, ByRef Feature As Feature, ByRef FeatureColor As Color, ByRef FeatureText As String, ByRef InUse As Boolean)
         With Feature
+            Dim FeatureBrush As New SolidBrush(FeatureColor)
+            Dim FeaturePen As New Pen(FeatureColor, .Width)
             ' A width of 0 draws a filled disk; otherwise an outline is drawn.
             If .Width = 0 Then
-                ImageDestination.Graphics.FillEllipse(New SolidBrush(FeatureColor), x - .Size / 2, y - .Size / 2, .Size, .Size)
+                ImageDestination.Graphics.FillEllipse(FeatureBrush, x - .Size / 2, y - .Size / 2, .Size, .Size)
             Else
-                ImageDestination.Graphics.DrawEllipse(New Pen(FeatureColor, .Width), x - .Size / 2, y - .Size / 2, .Size, .Size)
+                ImageDestination.Graphics.DrawEllipse(FeaturePen, x - .Size / 2, y - .Size / 2, .Size, .Size)
             End If
 
             ' A feature not in use is crossed out.
             If Not InUse Then
-                ImageDestination.Graphics.DrawLine(New Pen(FeatureColor, .Width), x - .Size / 2, y - .Size / 2, x + .Size / 2, y + .Size / 2)
-                ImageDestination.Graphics.DrawLine(New Pen(FeatureColor, .Width), x - .Size / 2, y + .Size / 2, x + .Size / 2, y - .Size / 2)
+                ImageDestination.Graphics.DrawLine(FeaturePen, x - .Size / 2, y - .Size / 2, x + .Size / 2, y + .Size / 2)
+                ImageDestination.Graphics.DrawLine(FeaturePen, x - .Size / 2, y + .Size / 2, x + .Size / 2, y - .Size / 2)
             End If
 
-            If .Labels Then ImageDestination.Graphics.DrawString(FeatureText, FeatureTextFont, New SolidBrush(FeatureColor), x + .Size / 2, y + .Size / 2)
+            If .Labels Then ImageDestination.Graphics.DrawString(FeatureText, FeatureTextFont, FeatureBrush, x + .Size / 2, y + .Size / 2)
+            FeaturePen.Dispose()
+            FeatureBrush.Dispose()
         End With
     End Sub
 

@@ -86,9 +86,10 @@ Public Class frmSelectTrack
             ' List entries are built in LoadFile as sport, a space, then local time, so the sport
             ' is the text before the first space.
             sFilename = TrackName.Substring(0, i - 1)
-            ' The Id is matched as text, so the local time from the list is turned back into UTC
-            ' in exactly this form; any other Id text never matches.
-            ActivityTime = EncodeDateTime(ParseDateTime(TrackName.Substring(i)).ToUniversalTime, "yyyy-MM-ddTHH:mm:ssZ")
+            ' Each Id is turned into local time text the way LoadFile lists it and matched against
+            ' this, as local times in the hour repeated at the end of daylight saving have no
+            ' single UTC time.
+            ActivityTime = TrackName.Substring(i)
 
             xrMain = XmlReader.Create(HistoryFile)
             Do While xrMain.ReadToFollowing("Activity")
@@ -99,7 +100,7 @@ Public Class frmSelectTrack
                     xrActivity.ReadToDescendant("Id")
                     xrActivity.Read()
 
-                    If xrActivity.Value = ActivityTime Then
+                    If EncodeDateTime(ParseDateTime(xrActivity.Value).ToLocalTime, "yyyy-MM-dd HH:mm:ss") = ActivityTime Then
                         ' This is the activity we're after, extract it
                         Do While xrActivity.ReadToFollowing("Lap")
                             frmMain.AddLap(ParseDateTime(xrActivity.GetAttribute("StartTime")))

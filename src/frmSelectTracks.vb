@@ -60,9 +60,9 @@ Public Class frmSelectTracks
                     End If
                     If eof Then
                         lineReader.ReadLine()
-                        ' Version 3 has one extra header line. LoadTrack skips the same line, so
-                        ' the two skips must stay in step.
-                        If version = 3 Then lineReader.ReadLine()
+                        ' Versions 1 to 3 have one extra header line. LoadTrack skips the same line,
+                        ' so the two skips must stay in step.
+                        If version <= 3 Then lineReader.ReadLine()
                         ' Each keyframe takes six lines.
                         For key = 1 To ParseInteger(lineReader.ReadLine)
                             lineReader.ReadLine()
@@ -177,14 +177,14 @@ Public Class frmSelectTracks
                                 Else
                                     heading = "Track " & EncodeInteger(trackNumber)
                                 End If
-                                ' A track with no time element is not listed and does not use up a
-                                ' number.
+                                ' A track with no time element is not listed, but still uses up a
+                                ' number, because LoadTrack counts every trk to find the track.
                                 If xmlReader1.ReadToFollowing("time") Then
                                     xmlReader1.Read()
                                     startDateTime = ParseDateTime(xmlReader1.Value)
                                     trackListings.Add(New TrackListing(File, "GPX", Nothing, heading, startDateTime, trackNumber))
-                                    trackNumber += 1
                                 End If
+                                trackNumber += 1
                                 xmlReader1.Close()
                             Loop
                     End Select
@@ -274,7 +274,7 @@ Public Class frmSelectTracks
                     ' it.
                     lineReader.ReadLine()
                     lineReader.ReadLine()
-                    If TrackListing.FileVersion = 3 Then lineReader.ReadLine()
+                    If TrackListing.FileVersion <= 3 Then lineReader.ReadLine()
                     For lineNumber = 1 To ParseInteger(lineReader.ReadLine)
                         lineReader.ReadLine()
                         lineReader.ReadLine()

@@ -57,7 +57,7 @@ Public Class frmTrackView
 
             DistanceMin = 1.0E+30
 
-            For Point = 0 To .TrackPoints + .Laps
+            For Point = 0 To .TrackPoints - 1
                 ConvertPositionToPoint(.Track(Point).Latitude, .Track(Point).Longitude, TrackX, TrackY)
 
                 ' Squared distance orders points the same as distance and avoids a square root.
@@ -159,6 +159,7 @@ Public Class frmTrackView
                 ConvertPositionToPoint(.Lap(Compteur).Latitude, .Lap(Compteur).Longitude, Lng, Lat)
                 .DrawFeature(MapView.ImageDestination, Lng, Lat, .LapPointFeature)
             Next Compteur
+            Pen.Dispose()
         End With
     End Sub
 

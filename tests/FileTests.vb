@@ -36,6 +36,7 @@ Public Class FileTests
         Assert.Equal(400, CType(Member(f, "bmpMapImage"), Bitmap).Width)
         Assert.Equal("course.ogps - OGPS", f.Text)
 
+        Answer = Nothing
         Boxes.Clear()
         Invoke(f, "OpenOGPSFile", Data("old.ogps"))
         Assert.Equal("Track 1", Tracks(f)(0).Name)
@@ -95,6 +96,8 @@ Public Class FileTests
         Assert.Equal("Running|Biking|Morning loop|Second loop", Listed)
         Assert.Equal(4, Member(f, "Tracks"))
         Assert.Equal("tracks.gpx > Morning loop", Tracks(f)(2).Name)
+        ' The untimed first trk is not listed, but the later tracks still load their own points.
+        Assert.Equal(60.1005, Tracks(f)(3).TrackPointArray(0).Latitude)
         Assert.NotEqual(Tracks(f)(0).Color, Tracks(f)(1).Color)
 
         ' One track alone loads at once, and Replace drops the old set.
@@ -106,6 +109,8 @@ Public Class FileTests
         Assert.Equal(1, Boxes.Count)
 
         Answer = Function(Box) DialogResult.Yes
+        Selecting.LoadFiles({Data("old.ogps")})
+        Assert.Equal(5, Tracks(f)(1).TrackPoints)
         Click(f, "ClearTracksFileToolStripMenuItem_Click")
         Assert.Equal(0, Member(f, "Tracks"))
     End Sub
