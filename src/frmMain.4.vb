@@ -1,7 +1,5 @@
-Imports Commons
 Imports System.IO
 Imports System.Drawing.Imaging
-Imports OGPS.MathStuff
 Imports System.Math
 
 Partial Public Class frmMain
