@@ -15,91 +15,91 @@ Public Class frmSelectTracks
         End If
     End Sub
     Public Sub LoadFiles(ByRef Files() As String)
-        Dim eof As Boolean
+        Dim readTracks As Boolean
         Dim File As String
         Dim version As Integer
-        Dim readNext As String
+        Dim versionLine As String
         Dim lineReader As System.IO.StreamReader = Nothing
         Dim xmlReader As XmlReader = Nothing
         Dim xmlReader1 As XmlReader = Nothing
 
-        Dim heading As String
+        Dim trackName As String
 
         Dim trackNumber As Integer
-        Dim versNum As Integer
+        Dim pointCount As Integer
         Dim startDateTime As DateTime
         Dim trackListings As New List(Of TrackListing)
 
-        Dim noLaps As Integer
+        Dim trackCount As Integer
 
-        Dim key As Integer
-        Dim subKey As Integer
+        Dim recordNumber As Integer
+        Dim subRecordNumber As Integer
 
         lstTracks.Items.Clear()
         For Each File In Files
             Try
                 lineReader = My.Computer.FileSystem.OpenTextFileReader(File)
                 If lineReader.ReadLine = "OGPS File" Then
-                    ' Despite its name, eof here means "go on reading". It turns False only when
-                    ' the user declines a file with an unknown version.
-                    eof = True
-                    readNext = lineReader.ReadLine
-                    If readNext = "File format version: 1" Then
+                    ' readTracks turns False only when the user declines a file with an unknown
+                    ' version.
+                    readTracks = True
+                    versionLine = lineReader.ReadLine
+                    If versionLine = "File format version: 1" Then
                         version = 1
-                    ElseIf readNext = "File format version: 2" Then
+                    ElseIf versionLine = "File format version: 2" Then
                         version = 2
-                    ElseIf readNext = "File format version: 3" Then
+                    ElseIf versionLine = "File format version: 3" Then
                         version = 3
-                    ElseIf readNext = "File format version: 4" Then
+                    ElseIf versionLine = "File format version: 4" Then
                         version = 4
                     Else
-                        If MsgBox("The file """ & File & """ appears to have been created by a later version of this program. Attempt to open anyway?", MsgBoxStyle.YesNo) = MsgBoxResult.No Then eof = False
+                        If MsgBox("The file """ & File & """ appears to have been created by a later version of this program. Attempt to open anyway?", MsgBoxStyle.YesNo) = MsgBoxResult.No Then readTracks = False
                         ' An unknown version is read with the newest layout, because every ">= 3"
                         ' and ">= 4" test passes for Integer.MaxValue.
                         version = Integer.MaxValue
                     End If
-                    If eof Then
+                    If readTracks Then
                         lineReader.ReadLine()
                         ' Versions 1 to 3 have one extra header line. LoadTrack skips the same line,
                         ' so the two skips must stay in step.
                         If version <= 3 Then lineReader.ReadLine()
-                        ' Each keyframe takes six lines.
-                        For key = 1 To ParseInteger(lineReader.ReadLine)
+                        ' Each calibration point takes six lines.
+                        For recordNumber = 1 To ParseInteger(lineReader.ReadLine)
                             lineReader.ReadLine()
                             lineReader.ReadLine()
                             lineReader.ReadLine()
                             lineReader.ReadLine()
                             lineReader.ReadLine()
                             lineReader.ReadLine()
-                        Next key
-                        ' Each waypoint takes three lines from version 3 on and two lines before
+                        Next recordNumber
+                        ' Each circle takes three lines from version 3 on and two lines before
                         ' that.
-                        For key = 1 To ParseInteger(lineReader.ReadLine)
+                        For recordNumber = 1 To ParseInteger(lineReader.ReadLine)
                             If version >= 3 Then lineReader.ReadLine()
                             lineReader.ReadLine()
                             lineReader.ReadLine()
-                        Next key
+                        Next recordNumber
                         ' From version 3 on this line is a track count. Before that it is a
                         ' boolean for whether the file holds a single track.
                         If version >= 3 Then
-                            noLaps = ParseInteger(lineReader.ReadLine)
+                            trackCount = ParseInteger(lineReader.ReadLine)
                         Else
                             If ParseBoolean(lineReader.ReadLine) Then
-                                noLaps = 1
+                                trackCount = 1
                             Else
-                                noLaps = 0
+                                trackCount = 0
                             End If
                         End If
-                        For trackNumber = 1 To noLaps
-                            ' From version 4 on each track starts with its heading plus two more
+                        For trackNumber = 1 To trackCount
+                            ' From version 4 on each track starts with its name plus two more
                             ' lines. Older tracks are named by their position, for example "Track
                             ' 2".
                             If version >= 4 Then
-                                heading = lineReader.ReadLine
+                                trackName = lineReader.ReadLine
                                 lineReader.ReadLine()
                                 lineReader.ReadLine()
                             Else
-                                heading = "Track " & EncodeInteger(trackNumber)
+                                trackName = "Track " & EncodeInteger(trackNumber)
                             End If
                             If version <= 2 Then
                                 lineReader.ReadLine()
@@ -107,33 +107,33 @@ Public Class frmSelectTracks
                                 lineReader.ReadLine()
                                 lineReader.ReadLine()
                                 ' The loop runs 0 To n, so it skips n + 1 blocks of four lines.
-                                For subKey = 0 To ParseInteger(lineReader.ReadLine)
+                                For subRecordNumber = 0 To ParseInteger(lineReader.ReadLine)
                                     lineReader.ReadLine()
                                     lineReader.ReadLine()
                                     lineReader.ReadLine()
                                     lineReader.ReadLine()
-                                Next subKey
+                                Next subRecordNumber
                             End If
-                            ' versNum is the number of six-line point records. The first line of
+                            ' pointCount is the number of six-line point records. The first line of
                             ' the first record is the track's start time.
-                            versNum = ParseInteger(lineReader.ReadLine)
+                            pointCount = ParseInteger(lineReader.ReadLine)
                             startDateTime = ParseDateTime(lineReader.ReadLine)
                             ' trackNumber is the track's 1-based position in the file. LoadTrack
                             ' uses it to skip the tracks before it.
-                            trackListings.Add(New TrackListing(File, "OGPS", version, heading, startDateTime, trackNumber))
+                            trackListings.Add(New TrackListing(File, "OGPS", version, trackName, startDateTime, trackNumber))
                             lineReader.ReadLine()
                             lineReader.ReadLine()
                             lineReader.ReadLine()
                             lineReader.ReadLine()
                             lineReader.ReadLine()
-                            For subKey = 2 To versNum
+                            For subRecordNumber = 2 To pointCount
                                 lineReader.ReadLine()
                                 lineReader.ReadLine()
                                 lineReader.ReadLine()
                                 lineReader.ReadLine()
                                 lineReader.ReadLine()
                                 lineReader.ReadLine()
-                            Next subKey
+                            Next subRecordNumber
                         Next trackNumber
                     End If
                 Else
@@ -148,15 +148,15 @@ Public Class frmSelectTracks
                         Case "TrainingCenterDatabase"
                             trackNumber = 1
                             Do While xmlReader.ReadToFollowing("Activity")
-                                heading = xmlReader.GetAttribute("Sport")
+                                trackName = xmlReader.GetAttribute("Sport")
                                 ' Line breaks are stripped so each listing stays on one line in
                                 ' the list box.
-                                heading = heading.Replace(vbCr, "").Replace(vbLf, "")
+                                trackName = trackName.Replace(vbCr, "").Replace(vbLf, "")
                                 ' The text of the Activity's Id is taken as its start time.
                                 xmlReader.ReadToDescendant("Id")
                                 xmlReader.Read()
                                 startDateTime = ParseDateTime(xmlReader.Value)
-                                trackListings.Add(New TrackListing(File, "TCX", Nothing, heading, startDateTime, trackNumber))
+                                trackListings.Add(New TrackListing(File, "TCX", Nothing, trackName, startDateTime, trackNumber))
                                 trackNumber += 1
                             Loop
                         Case "gpx"
@@ -172,17 +172,17 @@ Public Class frmSelectTracks
                                 xmlReader1.MoveToContent()
                                 If xmlReader1.Name = "name" Then
                                     xmlReader1.Read()
-                                    heading = xmlReader1.Value
-                                    heading = heading.Replace(vbCr, "").Replace(vbLf, "")
+                                    trackName = xmlReader1.Value
+                                    trackName = trackName.Replace(vbCr, "").Replace(vbLf, "")
                                 Else
-                                    heading = "Track " & EncodeInteger(trackNumber)
+                                    trackName = "Track " & EncodeInteger(trackNumber)
                                 End If
                                 ' A track with no time element is not listed, but still uses up a
                                 ' number, because LoadTrack counts every trk to find the track.
                                 If xmlReader1.ReadToFollowing("time") Then
                                     xmlReader1.Read()
                                     startDateTime = ParseDateTime(xmlReader1.Value)
-                                    trackListings.Add(New TrackListing(File, "GPX", Nothing, heading, startDateTime, trackNumber))
+                                    trackListings.Add(New TrackListing(File, "GPX", Nothing, trackName, startDateTime, trackNumber))
                                 End If
                                 trackNumber += 1
                                 xmlReader1.Close()
@@ -240,11 +240,11 @@ Public Class frmSelectTracks
     ''' reported only after any partial track has been handed on.
     ''' </summary>
     Private Sub LoadTrack(ByRef TrackListing As TrackListing)
-        Dim bGood As Boolean
+        Dim trackRead As Boolean
         ' Variables used for processing a track from file.
         Dim lineReader As System.IO.StreamReader = Nothing
-        Dim lineNumber As Integer
-        Dim subLineNumber As Integer
+        Dim recordNumber As Integer
+        Dim subRecordNumber As Integer
         Dim latitude As Double
         Dim longitude As Double
         Dim elevation As Double
@@ -268,35 +268,35 @@ Public Class frmSelectTracks
                     ' Create a new stream reader object.
                     lineReader = My.Computer.FileSystem.OpenTextFileReader(TrackListing.File)
 
-                    ' Keyframes
+                    ' Calibration points
                     lineReader.ReadLine()
                     ' These skip the "OGPS File" line, the version line and the header line after
                     ' it.
                     lineReader.ReadLine()
                     lineReader.ReadLine()
                     If TrackListing.FileVersion <= 3 Then lineReader.ReadLine()
-                    For lineNumber = 1 To ParseInteger(lineReader.ReadLine)
+                    For recordNumber = 1 To ParseInteger(lineReader.ReadLine)
                         lineReader.ReadLine()
                         lineReader.ReadLine()
                         lineReader.ReadLine()
                         lineReader.ReadLine()
                         lineReader.ReadLine()
                         lineReader.ReadLine()
-                    Next lineNumber
+                    Next recordNumber
 
-                    ' Waypoints
-                    For lineNumber = 1 To ParseInteger(lineReader.ReadLine)
+                    ' Circles
+                    For recordNumber = 1 To ParseInteger(lineReader.ReadLine)
                         If TrackListing.FileVersion >= 3 Then lineReader.ReadLine()
                         lineReader.ReadLine()
                         lineReader.ReadLine()
-                    Next lineNumber
+                    Next recordNumber
 
                     ' Number of tracks
                     lineReader.ReadLine()
 
                     ' Skip the preceding tracks.
-                    For lineNumber = 1 To TrackListing.TrackNumber - 1
-                        ' Version 4 tracks have three leading lines, which hold the heading.
+                    For recordNumber = 1 To TrackListing.TrackNumber - 1
+                        ' Version 4 tracks have three leading lines, which hold the name.
                         If TrackListing.FileVersion >= 4 Then
                             lineReader.ReadLine()
                             lineReader.ReadLine()
@@ -307,23 +307,23 @@ Public Class frmSelectTracks
                             lineReader.ReadLine()
                             lineReader.ReadLine()
                             lineReader.ReadLine()
-                            For subLineNumber = 0 To ParseInteger(lineReader.ReadLine)
+                            For subRecordNumber = 0 To ParseInteger(lineReader.ReadLine)
                                 lineReader.ReadLine()
                                 lineReader.ReadLine()
                                 lineReader.ReadLine()
                                 lineReader.ReadLine()
-                            Next subLineNumber
+                            Next subRecordNumber
                         End If
                         ' Six lines are skipped for each point record of a preceding track.
-                        For subLineNumber = 1 To ParseInteger(lineReader.ReadLine)
+                        For subRecordNumber = 1 To ParseInteger(lineReader.ReadLine)
                             lineReader.ReadLine()
                             lineReader.ReadLine()
                             lineReader.ReadLine()
                             lineReader.ReadLine()
                             lineReader.ReadLine()
                             lineReader.ReadLine()
-                        Next subLineNumber
-                    Next lineNumber
+                        Next subRecordNumber
+                    Next recordNumber
 
                     ' The reader now sits at the start of the chosen track.
                     myTrack.OpenTrack(lineReader, TrackListing.FileVersion)
@@ -331,10 +331,10 @@ Public Class frmSelectTracks
                     ' Create a new xml reader object.
                     xmlReader = XmlReader.Create(TrackListing.File)
                     ' This advances to the Nth Activity, where N is the 1-based TrackNumber.
-                    For lineNumber = 1 To TrackListing.TrackNumber
+                    For recordNumber = 1 To TrackListing.TrackNumber
 
                         xmlReader.ReadToFollowing("Activity")
-                    Next lineNumber
+                    Next recordNumber
 
                     ' The subtree limits the lap search to the chosen activity.
                     xmlReader1 = xmlReader.ReadSubtree
@@ -400,9 +400,9 @@ Public Class frmSelectTracks
 
                     ' XmlReader only reads forward, so the file is opened again to find the track.
                     xmlReader = XmlReader.Create(TrackListing.File)
-                    For lineNumber = 1 To TrackListing.TrackNumber
+                    For recordNumber = 1 To TrackListing.TrackNumber
                         xmlReader.ReadToFollowing("trk")
-                    Next lineNumber
+                    Next recordNumber
                     xmlReader1 = xmlReader.ReadSubtree
                     Do While xmlReader1.ReadToFollowing("trkpt")
                         latitude = ParseDouble(xmlReader1.GetAttribute("lat"))
@@ -427,10 +427,10 @@ Public Class frmSelectTracks
             End Select
             ' If an error comes partway through, the points read so far stay in myTrack and still
             ' go to ProcessTrack.
-            bGood = True
+            trackRead = True
 
         Catch
-            bGood = False
+            trackRead = False
         Finally
             ' Close the line reader.
             Try
@@ -462,7 +462,7 @@ Public Class frmSelectTracks
             frmMain.AddTrack(myTrack, TrackListing.NameForTrack)
         End If
 
-        If Not bGood Then
+        If Not trackRead Then
             MsgBox("Error loading track: " & TrackListing.ToString)
         End If
 
