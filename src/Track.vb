@@ -77,7 +77,7 @@ Public Class Track
     Public Function ProcessTrack() As Boolean
 
         Dim LapTime As Date
-        Dim TrackPointVariable, TrackPoint1, TrackPoint2 As TrackPoint
+        Dim LapTrackPoint, TrackPoint1, TrackPoint2 As TrackPoint
         Dim i As Integer
 
         If TrackPoints <> 0 Then Return True
@@ -87,7 +87,7 @@ Public Class Track
 
         Dim Interval2, Interval1 As Double
 
-        Dim PointCount As New List(Of TrackPoint)
+        Dim MergedPoints As New List(Of TrackPoint)
         Dim j As Integer = 0
         For i = 0 To PointList.Count - 1
             TrackPoint1 = PointList(i)
@@ -104,25 +104,25 @@ Public Class Track
                     TrackPoint2 = PointList(i - 1)
                     Interval2 = LapTime.Subtract(TrackPoint2.Time).TotalSeconds
                     Interval1 = TrackPoint1.Time.Subtract(LapTime).TotalSeconds
-                    TrackPointVariable.Time = LapTime
+                    LapTrackPoint.Time = LapTime
                     ' Linear interpolation weights each neighbour by the time to the other one.
                     ' Example: previous point at 0 s, this one at 10 s, lap at 4 s gives Interval2
                     ' = 4 and Interval1 = 6, so the value is (prev * 6 + cur * 4) / 10.
-                    TrackPointVariable.Latitude = (TrackPoint2.Latitude * Interval1 + TrackPoint1.Latitude * Interval2) / (Interval2 + Interval1)
-                    TrackPointVariable.Longitude = (TrackPoint2.Longitude * Interval1 + TrackPoint1.Longitude * Interval2) / (Interval2 + Interval1)
-                    TrackPointVariable.Elevation = (TrackPoint2.Elevation * Interval1 + TrackPoint1.Elevation * Interval2) / (Interval2 + Interval1)
-                    TrackPointVariable.HeartRate = (TrackPoint2.HeartRate * Interval1 + TrackPoint1.HeartRate * Interval2) / (Interval2 + Interval1)
-                    TrackPointVariable.IsLapPoint = True
-                    PointCount.Add(TrackPointVariable)
+                    LapTrackPoint.Latitude = (TrackPoint2.Latitude * Interval1 + TrackPoint1.Latitude * Interval2) / (Interval2 + Interval1)
+                    LapTrackPoint.Longitude = (TrackPoint2.Longitude * Interval1 + TrackPoint1.Longitude * Interval2) / (Interval2 + Interval1)
+                    LapTrackPoint.Elevation = (TrackPoint2.Elevation * Interval1 + TrackPoint1.Elevation * Interval2) / (Interval2 + Interval1)
+                    LapTrackPoint.HeartRate = (TrackPoint2.HeartRate * Interval1 + TrackPoint1.HeartRate * Interval2) / (Interval2 + Interval1)
+                    LapTrackPoint.IsLapPoint = True
+                    MergedPoints.Add(LapTrackPoint)
                 End If
             Next j
-            PointCount.Add(TrackPoint1)
+            MergedPoints.Add(TrackPoint1)
         Next i
 
         LapList = Nothing
         PointList = Nothing
-        TrackPointArray = PointCount.ToArray
-        TrackPoints = PointCount.Count
+        TrackPointArray = MergedPoints.ToArray
+        TrackPoints = MergedPoints.Count
 
         UpdateTrack()
 
@@ -342,7 +342,7 @@ Public Class Track
         Dim i As Integer
         Dim Flagged(0 To TrackPoints - 2) As Boolean
         Dim Value, Average, StandardDeviation, Score As Double
-        Dim N As New Integer
+        Dim N As Integer
         Dim MeasurementRange As New frmMain.MeasurementRangeStructure
 
         N = 0

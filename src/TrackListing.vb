@@ -36,7 +36,7 @@ Public Class TrackListing
         Return CompareToReturn
     End Function
 
-    Public Overrides Function toString() As String
+    Public Overrides Function ToString() As String
         ' Shows only the part of the path after the last directory separator. InStrRev returns 0 when there
         ' is none, so the whole path is kept.
         Return Mid(File, InStrRev(File, IO.Path.DirectorySeparatorChar) + 1) & " > " & TrackName & " (" & EncodeDateTime(TrackDate.ToLocalTime, "yyyy-MM-dd HH:mm:ss") & ")"
