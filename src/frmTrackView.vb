@@ -124,9 +124,9 @@ Public Class frmTrackView
     End Sub
 
     Private Sub DrawTrack()
-        Dim Compteur As Integer
+        Dim i As Integer
         Dim X1 As Single, Y1 As Single, X2 As Single, Y2 As Single
-        Dim Lat As Single, Lng As Single
+        Dim MapX As Single, MapY As Single
         Dim Pen As Pen
 
         With frmMain
@@ -135,30 +135,29 @@ Public Class frmTrackView
             ' pen is thick.
             Pen.EndCap = Drawing2D.LineCap.Round
 
-            ' The x result lands in Lng and the y result in Lat.
-            ConvertPositionToPoint(.Track(0).Latitude, .Track(0).Longitude, Lng, Lat)
-            X2 = Lng * MapView.ZoomFactor - MapView.PicX
-            Y2 = Lat * MapView.ZoomFactor - MapView.PicY
+            ConvertPositionToPoint(.Track(0).Latitude, .Track(0).Longitude, MapX, MapY)
+            X2 = MapX * MapView.ZoomFactor - MapView.PicX
+            Y2 = MapY * MapView.ZoomFactor - MapView.PicY
 
-            For Compteur = 1 To .TrackPoints - 1
-                ConvertPositionToPoint(.Track(Compteur).Latitude, .Track(Compteur).Longitude, Lng, Lat)
+            For i = 1 To .TrackPoints - 1
+                ConvertPositionToPoint(.Track(i).Latitude, .Track(i).Longitude, MapX, MapY)
 
                 'calculate coordinates
-                X1 = Lng * MapView.ZoomFactor - MapView.PicX
-                Y1 = Lat * MapView.ZoomFactor - MapView.PicY
+                X1 = MapX * MapView.ZoomFactor - MapView.PicX
+                Y1 = MapY * MapView.ZoomFactor - MapView.PicY
 
                 'draw segment
-                Pen.Color = .TrackSegment(Compteur - 1).Color
+                Pen.Color = .TrackSegment(i - 1).Color
                 MapView.gphMain.DrawLine(Pen, X2, Y2, X1, Y1)
                 ' Each segment starts where the previous one ended; Track(0) must exist.
                 X2 = X1
                 Y2 = Y1
-            Next Compteur
+            Next i
 
-            For Compteur = 0 To .Laps
-                ConvertPositionToPoint(.Lap(Compteur).Latitude, .Lap(Compteur).Longitude, Lng, Lat)
-                .DrawFeature(MapView.ImageDestination, Lng, Lat, .LapPointFeature)
-            Next Compteur
+            For i = 0 To .Laps
+                ConvertPositionToPoint(.Lap(i).Latitude, .Lap(i).Longitude, MapX, MapY)
+                .DrawFeature(MapView.ImageDestination, MapX, MapY, .LapPointFeature)
+            Next i
             Pen.Dispose()
         End With
     End Sub
