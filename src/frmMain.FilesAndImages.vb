@@ -115,9 +115,9 @@ Partial Public Class frmMain
         End If
 
         ' The graph panel (Panel2) is shown only on the track tab with chkShowGraph checked.
-        Dim NewSplitContainer2Panel1Collapsed As Boolean = Not (TabControl1.SelectedTab.Equals(tabTrack) And chkShowGraph.Checked)
-        If SplitContainer2.Panel2Collapsed <> NewSplitContainer2Panel1Collapsed Then
-            SplitContainer2.Panel2Collapsed = NewSplitContainer2Panel1Collapsed
+        Dim NewSplitContainer2Panel2Collapsed As Boolean = Not (TabControl1.SelectedTab.Equals(tabTrack) And chkShowGraph.Checked)
+        If SplitContainer2.Panel2Collapsed <> NewSplitContainer2Panel2Collapsed Then
+            SplitContainer2.Panel2Collapsed = NewSplitContainer2Panel2Collapsed
             ViewsChanged()
             ' redrawing the picture will automatically be called by resizing the picturebox after panel sizing, so we can just exit here
             Exit Sub

@@ -115,8 +115,8 @@ NoItemSelectedShortcuts:
 					' Proceeds only when TrackCoordinatesValid returns True. The fields are
 					' converted implicitly to Double and compared with exact equality.
 					If Not TrackCoordinatesValid() Then Exit Sub
-					Dim intLat As Double = txtLatitude.Text
-					Dim intLon As Double = txtLongitude.Text
+					Dim dblLat As Double = txtLatitude.Text
+					Dim dblLon As Double = txtLongitude.Text
 
 					Dim intTrack As Integer
 					Dim intTrackPoint As Integer
@@ -131,7 +131,7 @@ NoItemSelectedShortcuts:
 									' compared, so a later lap point at the same coordinates
 									' replaces the earlier match.
 									If (Not blFound) Or (.IsLapPoint) Then
-										If (Track(intTrack).TrackPointArray(intTrackPoint).Latitude = intLat) And (Track(intTrack).TrackPointArray(intTrackPoint).Longitude = intLon) Then
+										If (Track(intTrack).TrackPointArray(intTrackPoint).Latitude = dblLat) And (Track(intTrack).TrackPointArray(intTrackPoint).Longitude = dblLon) Then
 											intFoundTrack = intTrack
 											intFoundTrackPoint = intTrackPoint
 											If .IsLapPoint Then
