@@ -44,7 +44,7 @@ Public Class ColorList
       For Each Color As Color In varColorList
          ' Each color is written as "(A, R, G, B), ", and the trailing separator is what Load
          ' expects.
-         Setting &= "(" & EncodeInteger(CInt(Color.A)) & ", " & EncodeInteger(CInt(Color.R)) & ", " & EncodeInteger(CInt(Color.G)) & ", " & EncodeInteger(CInt(Color.B)) & "), "
+         Setting &= "(" & EncodeInteger(Color.A) & ", " & EncodeInteger(Color.R) & ", " & EncodeInteger(Color.G) & ", " & EncodeInteger(Color.B) & "), "
       Next
       Return Setting
    End Function

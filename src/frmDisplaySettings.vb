@@ -22,9 +22,8 @@ Public Class frmDisplaySettings
             Case Keys.Control Or Keys.Alt Or Keys.C
                 My.Computer.Clipboard.SetText(frmMain.Display.Save, TextDataFormat.UnicodeText)
             Case Keys.Control Or Keys.Alt Or Keys.V
-                Dim MyDS As DisplaySettings = frmMain.Display
                 ' Load reports failure by returning False.
-                If Not MyDS.Load(My.Computer.Clipboard.GetText(TextDataFormat.UnicodeText)) Then MsgBox("Error loading settings from clipboard")
+                If Not frmMain.Display.Load(My.Computer.Clipboard.GetText(TextDataFormat.UnicodeText)) Then MsgBox("Error loading settings from clipboard")
             Case Else
         End Select
     End Sub

@@ -82,9 +82,10 @@ Public Class frmMeasuringTool
 
         ' total displacement, local temporary and ultimate
         Dim TotalDistance As Double = 0
-        ' X0 and Y0 start at 0, but they are never read until the first point has set them.
+        ' Latitude0 and Longitude0 start at 0, but they are never read until the first point has
+        ' set them.
         Dim IsFirstPoint As Boolean
-        Dim X0, X1, Y0, Y1 As Double
+        Dim Latitude0, Latitude1, Longitude0, Longitude1 As Double
         Dim MeasuringPoint As PointF
 
         ' can only measure distance if there are measuring
@@ -102,17 +103,17 @@ Public Class frmMeasuringTool
                 ' added to the TotalDistance
 
                 'Convert the point location to position values
-                frmMain.ConvertPointToPosition(MeasuringPoint.X, MeasuringPoint.Y, X1, Y1)
+                frmMain.ConvertPointToPosition(MeasuringPoint.X, MeasuringPoint.Y, Latitude1, Longitude1)
 
-                ' X is treated as latitude in degrees: the Y difference is scaled by the cosine of
-                ' the mean X, and degrees become metres at 1,000,000 / 9, about 111,111 m per
-                ' degree. For example, 0.001 apart in X gives 111.1 m, and 0.001 apart in Y at X =
+                ' The longitude difference is scaled by the cosine of the mean latitude, and
+                ' degrees become metres at 1,000,000 / 9, about 111,111 m per degree. For example,
+                ' 0.001 apart in latitude gives 111.1 m, and 0.001 apart in longitude at latitude
                 ' 60 gives 55.6 m.
                 If Not IsFirstPoint Then
                     ' the distance in degrees is converted into metres
                     TotalDistance = TotalDistance _
-                              + Math.Sqrt((X0 - X1) ^ 2 _
-                                        + ((Y0 - Y1) * Math.Cos((X0 + X1) * Math.PI / 360)) ^ 2) _
+                              + Math.Sqrt((Latitude0 - Latitude1) ^ 2 _
+                                        + ((Longitude0 - Longitude1) * Math.Cos((Latitude0 + Latitude1) * Math.PI / 360)) ^ 2) _
                                         * 1000000 / 9
                 End If
                 'the most recent point is identified as the earlier point when the function
@@ -120,8 +121,8 @@ Public Class frmMeasuringTool
                 IsFirstPoint = False
                 'After the calculation has been done the values for the most recent point must
                 'be stored so they can be referred to again, the previous values are replaced.
-                X0 = X1
-                Y0 = Y1
+                Latitude0 = Latitude1
+                Longitude0 = Longitude1
             Next
 
             ' Undo is enabled for a single point too, though the total stays 0 m because there is

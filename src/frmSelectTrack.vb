@@ -61,7 +61,7 @@ Public Class frmSelectTrack
     End Sub
 
     Private Sub LoadTrack(ByRef TrackName As String)
-        Dim sFilename As String
+        Dim sSport As String
         Dim ActivityTime As String
         Dim sAltitude, sLatitude, sLongitude, sHR As Double
         Dim TrackTime As DateTime
@@ -85,7 +85,7 @@ Public Class frmSelectTrack
             i = InStr(TrackName, " ")
             ' List entries are built in LoadFile as sport, a space, then local time, so the sport
             ' is the text before the first space.
-            sFilename = TrackName.Substring(0, i - 1)
+            sSport = TrackName.Substring(0, i - 1)
             ' Each Id is turned into local time text the way LoadFile lists it and matched against
             ' this, as local times in the hour repeated at the end of daylight saving have no
             ' single UTC time.
@@ -93,7 +93,7 @@ Public Class frmSelectTrack
 
             xrMain = XmlReader.Create(HistoryFile)
             Do While xrMain.ReadToFollowing("Activity")
-                If xrMain.GetAttribute("Sport") = sFilename Then
+                If xrMain.GetAttribute("Sport") = sSport Then
                     xrActivity = xrMain.ReadSubtree
 
                     ' Read Activity ID
