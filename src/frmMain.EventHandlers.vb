@@ -8,8 +8,7 @@ Partial Public Class frmMain
     ' Tools Menu
     Private Sub ReassignTrackColorsToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ReassignTrackColorsToolStripMenuItem.Click
 
-        ' Tracks compared with Nothing is a test for a count of zero.
-        If Tracks = Nothing Then
+        If Tracks = 0 Then
             MsgBox("No tracks loaded")
             Exit Sub
         End If
@@ -81,8 +80,8 @@ Partial Public Class frmMain
             ' Converts the control pixel to unscaled map coordinates: the pan offset is added
             ' first, then the sum is divided by the zoom. For example, PicX 200, e.X 50 and zoom
             ' 0.5 give 500. The same conversion is repeated in every mouse handler below.
-            Dim viewX As Single = Fix(MapView.PicX + e.X) / MapView.ZoomFactor
-            Dim viewY As Single = Fix(MapView.PicY + e.Y) / MapView.ZoomFactor
+            Dim viewX As Single = (MapView.PicX + e.X) / MapView.ZoomFactor
+            Dim viewY As Single = (MapView.PicY + e.Y) / MapView.ZoomFactor
 
             If TabControl1.SelectedTab.Equals(tabCalibration) Then
 
@@ -96,9 +95,9 @@ Partial Public Class frmMain
                         txtY.Text = viewY.ToString
                     Case Keys.Control  ' Select calibration point with track coordinates
 
-                        ' An Integer count compared with Nothing is a test for zero. With no
-                        ' clickable tracks there is no point to snap to, so nothing is filled in.
-                        If ClickableTracks.Count = Nothing Then Exit Sub
+                        ' With no clickable tracks there is no point to snap to, so nothing is
+                        ' filled in.
+                        If ClickableTracks.Count = 0 Then Exit Sub
 
                         Dim n As Integer
                         Dim p As Integer
@@ -106,9 +105,7 @@ Partial Public Class frmMain
                         txtLatitude.Text = Track(n).TrackPointArray(p).Latitude.ToString
                         txtLongitude.Text = Track(n).TrackPointArray(p).Longitude.ToString
 
-                    ' The two key flags are separate bits, so their sum is the same as combining
-                    ' them with Or.
-                    Case Keys.Control + Keys.Shift  ' Select calibration point with estimated real coordinates
+                    Case Keys.Control Or Keys.Shift  ' Select calibration point with estimated real coordinates
                         Dim latitudeEstimate As Double
                         Dim longitudeEstimate As Double
                         ConvertPointToPosition(viewX, viewY, latitudeEstimate, longitudeEstimate)
@@ -161,8 +158,8 @@ Partial Public Class frmMain
         If LeftMouseButton(e) Then
             If TabControl1.SelectedTab.Equals(tabCircles) Then
 
-                Dim viewX As Single = Fix(MapView.PicX + e.X) / MapView.ZoomFactor
-                Dim viewY As Single = Fix(MapView.PicY + e.Y) / MapView.ZoomFactor
+                Dim viewX As Single = (MapView.PicX + e.X) / MapView.ZoomFactor
+                Dim viewY As Single = (MapView.PicY + e.Y) / MapView.ZoomFactor
 
                 ' Select the target circle
                 Dim circleHit As Integer = SelectedCircle(viewX, viewY)
@@ -193,8 +190,8 @@ Partial Public Class frmMain
 
         If RightMouseButton(e) Then
 
-            Dim viewXOriginal As Single = Fix(MapView.PicX + e.X) / MapView.ZoomFactor
-            Dim viewYOriginal As Single = Fix(MapView.PicY + e.Y) / MapView.ZoomFactor
+            Dim viewXOriginal As Single = (MapView.PicX + e.X) / MapView.ZoomFactor
+            Dim viewYOriginal As Single = (MapView.PicY + e.Y) / MapView.ZoomFactor
 
             ' Alt turns off measuring for this press, so the right button falls through to the
             ' behaviour of the current tab.
@@ -228,7 +225,7 @@ Partial Public Class frmMain
 
                             ' Snap to closest track point
 
-                            If ClickableTracks.Count = Nothing Then Exit Sub
+                            If ClickableTracks.Count = 0 Then Exit Sub
 
                             Dim n As Integer
                             Dim p As Integer
@@ -272,8 +269,8 @@ Partial Public Class frmMain
         If RightMouseButton(e) Then
 
 
-            Dim viewX As Single = Fix(MapView.PicX + e.X) / MapView.ZoomFactor
-            Dim viewY As Single = Fix(MapView.PicY + e.Y) / MapView.ZoomFactor
+            Dim viewX As Single = (MapView.PicX + e.X) / MapView.ZoomFactor
+            Dim viewY As Single = (MapView.PicY + e.Y) / MapView.ZoomFactor
 
             If DraggingMeasurement = True Then
 
@@ -337,8 +334,8 @@ Partial Public Class frmMain
                     If frmCircleName.ShowDialog() = Windows.Forms.DialogResult.OK Then
 
                         ' Create circle
-                        Dim viewX As Single = Fix(MapView.PicX + e.X) / MapView.ZoomFactor
-                        Dim viewY As Single = Fix(MapView.PicY + e.Y) / MapView.ZoomFactor
+                        Dim viewX As Single = (MapView.PicX + e.X) / MapView.ZoomFactor
+                        Dim viewY As Single = (MapView.PicY + e.Y) / MapView.ZoomFactor
 
                         OGPSFileSaved = False
 
@@ -571,9 +568,9 @@ Partial Public Class frmMain
     ' Track context menu
     Private Sub TrackMoveUpToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TrackMoveUpToolStripMenuItem.Click
 
-        ' ActiveTrack compared with Nothing is a test for zero, so the first track cannot move up.
-        ' Reversing two entries swaps the track with the one before it.
-        If Not ActiveTrack = Nothing Then
+        ' The first track cannot move up. Reversing two entries swaps the track with the one
+        ' before it.
+        If Not ActiveTrack = 0 Then
 
             OGPSFileSaved = False
 
@@ -724,9 +721,8 @@ Partial Public Class frmMain
 
     ' Circles
     Private Sub btnClearCircles_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClearCircles.Click
-        ' Circles compared with Nothing is a test for zero, so the prompt appears only when
-        ' circles exist.
-        If Not Circles = Nothing Then
+        ' The prompt appears only when circles exist.
+        If Not Circles = 0 Then
             If MsgBox("Are you sure you want to delete all the circles?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
 
                 OGPSFileSaved = False
