@@ -3,28 +3,6 @@ Imports System.Math
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
-#Region "Track data"
-#End Region
-
-#Region "Calibration data"
-
-#End Region
-
-#Region "Circles"
-#End Region
-
-#Region "Selection"
-#End Region
-
-#Region "Graph"
-
-#End Region
-
-#Region "Control"
-
-
-#End Region
-
 #Region "Drawing"
 
     Private Sub DrawTrackPoints(ByRef ImageDestination As ImageDestinationStructure)

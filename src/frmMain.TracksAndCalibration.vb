@@ -1,22 +1,6 @@
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
-#Region " Class Variables "
-
-    'Display variables
-
-    'Track lists
-
-    'Calibration variables
-
-    'Circle variables
-
-    'Playback variables
-
-    'Selection variables
-
-#End Region
-
 #Region " Track Lists "
 
     Private Sub UpdateTrackLists(ByRef ResetActiveTrack As Boolean)
@@ -139,14 +123,13 @@ Partial Public Class frmMain
 
         'Changes the color of track segments in response to a color change
         Dim i As Integer
-        Dim TrackRange As MeasurementRangeStructure
+        Dim ColorRange As MeasurementRangeStructure
 
-        ' Me. is needed because the local TrackRange hides the TrackRange function.
-        TrackRange.ValueLow = Me.TrackRange.ValueLow
-        TrackRange.ValueHigh = Me.TrackRange.ValueHigh
+        ColorRange.ValueLow = TrackRange.ValueLow
+        ColorRange.ValueHigh = TrackRange.ValueHigh
 
         For i = 0 To Tracks - 1
-            Track(i).SetTrackSegmentColors(Display.TrackGraphColors, TrackMeasurement, TrackRange)
+            Track(i).SetTrackSegmentColors(Display.TrackGraphColors, TrackMeasurement, ColorRange)
         Next
 
     End Sub
@@ -357,14 +340,13 @@ Partial Public Class frmMain
         Dim TopDistance As Double
         Dim RightDistance As Double
         Dim BottomDistance As Double
-        Dim LongitudeAdjustment As Double
+        Dim WestLongitudeRange As Double
 
         'Other variables
-        Dim TempCalibrationLatitude As Double
-        Dim RepresentativeLatitude As Double
+        Dim SouthLatitudeRange As Double
+        Dim MeanCos As Double
 
         Dim CalibrationPointsInUse As Integer
-        Dim j As Integer
 
         'Get number of calibration points being used
         CalibrationPointsInUse = 0
@@ -389,12 +371,11 @@ Partial Public Class frmMain
                     EastBound = -180
                 Else
                     For i = 0 To CalibrationPoints - 1
-                        j = i
-                        If Calibration(j).InUse = True Then
-                            CalibrationX = Calibration(j).X
-                            CalibrationY = Calibration(j).Y
-                            CalibrationLatitude = Calibration(j).Latitude
-                            CalibrationLongitude = Calibration(j).Longitude
+                        If Calibration(i).InUse = True Then
+                            CalibrationX = Calibration(i).X
+                            CalibrationY = Calibration(i).Y
+                            CalibrationLatitude = Calibration(i).Latitude
+                            CalibrationLongitude = Calibration(i).Longitude
                             Exit For
                         End If
                     Next
@@ -422,8 +403,8 @@ Partial Public Class frmMain
                 End If
 
                 'Create calibration
-                RepresentativeLatitude = Math.Cos((NorthBound + SouthBound) * Math.PI / 360) 'Multiply bounding degrees by RepresentativeLatitude degrees per latitude degree
-                ImageLongitudeRange = (EastBound - WestBound) * RepresentativeLatitude
+                MeanCos = Math.Cos((NorthBound + SouthBound) * Math.PI / 360) 'Longitude degrees times MeanCos give lengths in latitude degrees
+                ImageLongitudeRange = (EastBound - WestBound) * MeanCos
                 ImageLatitudeRange = NorthBound - SouthBound
                 ' A zero span, such as a single-point track, would make the margin zero and the
                 ' zoom divisors below zero.
@@ -436,8 +417,8 @@ Partial Public Class frmMain
                 LeftDistance = Math.Max(ImageLongitudeRange, ImageLatitudeRange) * 0.025
                 NorthBound += LeftDistance
                 SouthBound -= LeftDistance
-                WestBound = WestBound - LeftDistance / RepresentativeLatitude
-                EastBound = EastBound + LeftDistance / RepresentativeLatitude
+                WestBound = WestBound - LeftDistance / MeanCos
+                EastBound = EastBound + LeftDistance / MeanCos
 
                 If CalibrationPointsInUse = 0 Then
                     CalibrationX = bmpShadedMapImage.Width / 2
@@ -451,14 +432,14 @@ Partial Public Class frmMain
                 LeftDistance = CalibrationX
                 RightDistance = bmpShadedMapImage.Width - CalibrationX
                 ImageLatitudeRange = NorthBound - CalibrationLatitude
-                TempCalibrationLatitude = CalibrationLatitude - SouthBound
-                LongitudeAdjustment = (CalibrationLongitude - WestBound) * RepresentativeLatitude
-                ImageLongitudeRange = (EastBound - CalibrationLongitude) * RepresentativeLatitude
+                SouthLatitudeRange = CalibrationLatitude - SouthBound
+                WestLongitudeRange = (CalibrationLongitude - WestBound) * MeanCos
+                ImageLongitudeRange = (EastBound - CalibrationLongitude) * MeanCos
 
                 'Determine how much to zoom in by
                 MapZoom = (TopDistance / ImageLatitudeRange)
-                MapZoom = Math.Min(MapZoom, BottomDistance / TempCalibrationLatitude)
-                MapZoom = Math.Min(MapZoom, LeftDistance / LongitudeAdjustment)
+                MapZoom = Math.Min(MapZoom, BottomDistance / SouthLatitudeRange)
+                MapZoom = Math.Min(MapZoom, LeftDistance / WestLongitudeRange)
                 MapZoom = Math.Min(MapZoom, RightDistance / ImageLongitudeRange)
 
                 WeightCalibration.AddPoint(CalibrationLongitude, CalibrationLatitude, CalibrationX, CalibrationY)
@@ -475,8 +456,7 @@ Partial Public Class frmMain
                     WeightCalibration = New WeightCalibration
                     For i = 0 To CalibrationPoints - 1
                         If Calibration(i).InUse = True Then
-                            j = i
-                            WeightCalibration.AddPoint(Calibration(j).Longitude, Calibration(j).Latitude, Calibration(j).X, Calibration(j).Y)
+                            WeightCalibration.AddPoint(Calibration(i).Longitude, Calibration(i).Latitude, Calibration(i).X, Calibration(i).Y)
                         End If
                     Next
                     WeightCalibration.Calibrate()
