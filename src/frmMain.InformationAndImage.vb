@@ -157,7 +157,7 @@ Partial Public Class frmMain
         End If
         ' DegMin is in thousandths of an arc minute, so the three parts are degrees, whole minutes
         ' and three decimal places. For example, 59.5 becomes 3570000 and prints as N59°30.000'.
-        Return NegPos & (DegMin \ 60000).ToString.PadLeft(DegreeDigits, CChar("0")) & "°" & _
+        Return NegPos & (DegMin \ 60000).ToString.PadLeft(DegreeDigits, "0"c) & "°" & _
             ((DegMin Mod 60000) \ 1000).ToString.PadLeft(2, "0"c) & "." & _
             (DegMin Mod 1000).ToString.PadLeft(3, "0"c) & "'"
     End Function
@@ -167,14 +167,14 @@ Partial Public Class frmMain
         If Speed = 0 Or Double.IsNaN(Speed) Then Return ""
         ' This is seconds per kilometre from a speed in m/s. For example, 4 m/s gives 250 s, which
         ' prints as 4:10.
-        Dim SpeedMS As Integer = CInt(Math.Round(1000 / Speed))
+        Dim PaceSeconds As Integer = CInt(Math.Round(1000 / Speed))
         Dim NegString As String
-        If SpeedMS < 0 Then
+        If PaceSeconds < 0 Then
             NegString = "-"
-            SpeedMS = -SpeedMS
+            PaceSeconds = -PaceSeconds
         Else : NegString = ""
         End If
-        Return NegString & (SpeedMS \ 60).ToString & ":" & (SpeedMS Mod 60).ToString.PadLeft(2, CChar("0"))
+        Return NegString & (PaceSeconds \ 60).ToString & ":" & (PaceSeconds Mod 60).ToString.PadLeft(2, "0"c)
     End Function
     Private Sub DrawImage(ByRef ImageDestination As ImageDestinationStructure, ByRef UpperLayerOnly As Boolean)
         If Not UpperLayerOnly Then
@@ -240,14 +240,12 @@ Partial Public Class frmMain
     End Sub
     Private Sub DrawCircles(ByRef ImageDestination As ImageDestinationStructure)
         For i As Integer = 0 To Circles - 1
-            Dim j As Integer = i
-            DrawFeature(ImageDestination, CSng(Circle(j).X), CSng(Circle(j).Y), Display.Circle, Circle(j).CircleName, True)
+            DrawFeature(ImageDestination, CSng(Circle(i).X), CSng(Circle(i).Y), Display.Circle, Circle(i).CircleName, True)
         Next
     End Sub
     Private Sub DrawCalibrationPoints(ByRef ImageDestination As ImageDestinationStructure)
         For i As Integer = 0 To CalibrationPoints - 1
-            Dim j As Integer = i
-            DrawFeature(ImageDestination, CSng(Calibration(j).X), CSng(Calibration(j).Y), Display.CalibrationPoint, Calibration(j).PointName, Calibration(j).InUse)
+            DrawFeature(ImageDestination, CSng(Calibration(i).X), CSng(Calibration(i).Y), Display.CalibrationPoint, Calibration(i).PointName, Calibration(i).InUse)
         Next
     End Sub
     Private Sub DrawPlaybackPoints(ByRef ImageDestination As ImageDestinationStructure)
