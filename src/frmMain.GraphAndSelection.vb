@@ -301,32 +301,32 @@ Partial Public Class frmMain
 
             .ResetClip()
 
-            Dim GraphPath2 As New Drawing2D.GraphicsPath
+            Dim GridLines As New Drawing2D.GraphicsPath
 
             ' Visible x range in graph units. Example: Width 500, zoom 2, PicX 300 shows 0.3 to
             ' 0.8 of GraphLength.
             MeasurementX = GraphView.PicX / ImageDestination.ZoomFactor
             PointX = (GraphView.PicX + PlottingArea.Width) / ImageDestination.ZoomFactor
 
-            LabelAxis(ImageDestination, GraphPath2, AxisEnum.XAxis, PlottingArea.Width, MeasurementX / PlottingArea.Width * GraphLength, PointX / PlottingArea.Width * GraphLength, SelectedGraphType = GraphTypeEnum.Time)
+            LabelAxis(ImageDestination, GridLines, AxisEnum.XAxis, PlottingArea.Width, MeasurementX / PlottingArea.Width * GraphLength, PointX / PlottingArea.Width * GraphLength, SelectedGraphType = GraphTypeEnum.Time)
 
             If ValueRangeValid Then
                 Select Case GraphMeasurement
-                    Case MeasurementEnum.Track : LabelAxis(ImageDestination, GraphPath2, AxisEnum.YAxis, PlottingArea.Height, Low + 1, High + 1, False)
+                    Case MeasurementEnum.Track : LabelAxis(ImageDestination, GridLines, AxisEnum.YAxis, PlottingArea.Height, Low + 1, High + 1, False)
                     ' Speed labels are scaled by 3.6, which turns m/s into km/h. Tick positions
                     ' use the same scaled Low and High, so they still line up.
-                    Case MeasurementEnum.Speed, MeasurementEnum.PointSpeed : LabelAxis(ImageDestination, GraphPath2, AxisEnum.YAxis, PlottingArea.Height, Low * 3.6, High * 3.6, False)
-                    Case MeasurementEnum.Elevation, MeasurementEnum.HeartRate : LabelAxis(ImageDestination, GraphPath2, AxisEnum.YAxis, PlottingArea.Height, Low, High, False)
+                    Case MeasurementEnum.Speed, MeasurementEnum.PointSpeed : LabelAxis(ImageDestination, GridLines, AxisEnum.YAxis, PlottingArea.Height, Low * 3.6, High * 3.6, False)
+                    Case MeasurementEnum.Elevation, MeasurementEnum.HeartRate : LabelAxis(ImageDestination, GridLines, AxisEnum.YAxis, PlottingArea.Height, Low, High, False)
                 End Select
             End If
 
             ' Grid lines are drawn over the fill and clipped, while the labels, drawn earlier, sit
             ' unclipped in the margins.
             .SetClip(PlottingArea)
-            .DrawPath(New Pen(Display.GraphGridLine.Color, Display.GraphGridLine.Width), GraphPath2)
+            .DrawPath(New Pen(Display.GraphGridLine.Color, Display.GraphGridLine.Width), GridLines)
             .ResetClip()
 
-            GraphPath2.Dispose()
+            GridLines.Dispose()
         End With
     End Sub
 
@@ -578,7 +578,7 @@ Partial Public Class frmMain
     Private Sub FindGraphPoint(ByRef ClickX As Single, ByRef ClickY As Single, ByRef PointNumber As Integer)
         If ActiveTrack = -1 Then Exit Sub
 
-        Dim Graph_Lap_Search As Boolean = ClickY < PlottingArea.Top
+        Dim LapSearch As Boolean = ClickY < PlottingArea.Top
 
         Dim DistanceBetweenPoints, SearchRange As Double
         Dim DistanceToPointLimit As Double = Double.MaxValue
@@ -591,7 +591,7 @@ Partial Public Class frmMain
         TrackNumber = ActiveTrack
         With Track(TrackNumber)
             For SearchPoint = 0 To .TrackPoints - 1
-                If Not Graph_Lap_Search Or .TrackPointArray(SearchPoint).IsLapPoint Then
+                If Not LapSearch Or .TrackPointArray(SearchPoint).IsLapPoint Then
                     Select Case SelectedGraphType
                         Case GraphTypeEnum.Time : PointX = .TrackPointArray(SearchPoint).ElapsedTime
                         Case GraphTypeEnum.Distance : PointX = .TrackPointArray(SearchPoint).Distance
@@ -606,8 +606,8 @@ Partial Public Class frmMain
                         ' A lap bar within half its width wins over plain points, as on the map. A
                         ' click above the plotting area searches lap points only, since that strip
                         ' holds the lap labels.
-                        If Not Graph_Lap_Search And DistanceBetweenPoints <= SearchRange Then
-                            Graph_Lap_Search = True
+                        If Not LapSearch And DistanceBetweenPoints <= SearchRange Then
+                            LapSearch = True
                             DistanceToPointLimit = Double.MaxValue
                         End If
                     End If
@@ -642,17 +642,17 @@ Partial Public Class frmMain
     End Function
 
     Private Function SelectedCircle(ByRef ClickX As Single, ByRef ClickY As Single) As Integer
-        Dim Distance As Single, ClickedCircles As Integer
+        Dim Distance As Single, SearchCircle As Integer
 
         Dim MinimumSearchDistance As Single = (Display.Circle.Size + Display.Circle.Width) / 2 / MapView.ZoomFactor
         Dim MinimumSearchDistance2 As Single = MinimumSearchDistance ^ 2
         Dim PointNumber As Integer = -1
 
-        For ClickedCircles = 0 To Circles - 1
-            Distance = (ClickX - Circle(ClickedCircles).X) ^ 2 + (ClickY - Circle(ClickedCircles).Y) ^ 2
+        For SearchCircle = 0 To Circles - 1
+            Distance = (ClickX - Circle(SearchCircle).X) ^ 2 + (ClickY - Circle(SearchCircle).Y) ^ 2
             If Distance <= MinimumSearchDistance2 Then
                 MinimumSearchDistance2 = Distance
-                PointNumber = ClickedCircles
+                PointNumber = SearchCircle
             End If
         Next
         Return PointNumber
