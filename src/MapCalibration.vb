@@ -99,7 +99,7 @@ Public Class MapCalibration
         MatrixInverse(XMatrix)
         MatrixMultiply(XMatrix, TMatrix, ZMatrix)
 
-        ' The result is 6×1: rows 0 to 2 feed X and rows 3 to 5 feed Y, in the order TranformPoint
+        ' The result is 6×1: rows 0 to 2 feed X and rows 3 to 5 feed Y, in the order TransformPoint
         ' reads them.
         MatrixMultiply(ZMatrix, YMatrix, TransformationMatrix)
 
@@ -132,7 +132,7 @@ Public Class MapCalibration
     ''' <summary>
     ''' Example: coefficients 2, 0, 10, 0, -3, 50 map longitude 5 and latitude 4 to X 20 and Y 38.
     ''' </summary>
-    Public Sub TranformPoint(ByRef X As Double, ByRef Y As Double, ByVal Longitude As Double, ByVal Latitude As Double)
+    Public Sub TransformPoint(ByRef X As Double, ByRef Y As Double, ByVal Longitude As Double, ByVal Latitude As Double)
         If Not MapCalibrated Then
             Err.Raise(vbObjectError + 515, "OGPS.MapCalibration", "The map has not been calibrated.")
             Exit Sub
